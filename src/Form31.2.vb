@@ -165,7 +165,7 @@ Partial Public Class Form31
     Private Sub Ustaw_Grid()
 
         Dim k As New JK_Bibliotekax_4.JKDGV_Class.Kolumny_Class
-        x = New JK_Bibliotekax_4.JKDGV_Class(DGV_Towary, k, CheckBox_EditOnGrid, Button_Towary_Filtruj, Button_Towary_FiltrujKasuj, TextBox2, New CheckBox With {.Name = "CheckBox_AutoSzukanie", .Checked = True}, Button_Odswiez, True, , , , , , JK_Bibliotekax_4.JKDGV_Class.DataSource_Type_Enum.Tablica_Statyczna, , , , , , , , Towary)
+        x = New JK_Bibliotekax_4.JKDGV_Class(DGV_Towary, k, CheckBox_EditOnGrid, Button_Towary_Filtruj, Button_Towary_FiltrujKasuj, TextBox2, New CheckBox With {.Name = "CheckBox_AutoSzukanie", .Checked = True}, Button_Odswiez, True, , , , , , JK_Bibliotekax_4.JKDGV_Class.DataSource_Type_Enum.Tablica_Statyczna, , , , , , , , ___Towary_Class.Towary)
 
         k.Zmien_Parametry_Kolumny(DGV_Towary, "Nazwa", False, , , , , , , , False)
         k.Zmien_Parametry_Kolumny(DGV_Towary, "Opis", False, , , , , , , , False)
@@ -187,7 +187,7 @@ Partial Public Class Form31
         x.Dodaj_Control_Do_EnabledAfterCheck(Button_WykonajDzialania)
 
 
-        x.Odswiez_DGV(Towary)
+        x.Odswiez_DGV(___Towary_Class.Towary)
 
         x.WierszSumowania_Ukryj()
 
@@ -203,7 +203,9 @@ Partial Public Class Form31
                                                                              "'[' + TwG_Kod +'] ' + TwG_Nazwa", _
                                                                              False)
 
-        ' Root key "0" lets top-level groups, whose parent number is 0, attach under it.
+        ' Root key "0" lets top-level groups, whose parent number is 0, attach under it. The tree is
+        ' emptied first: it is filled again on every company switch.
+        TreeView_Grupy.Nodes.Clear()
         TreeView_Grupy.Nodes.Add("0", "Grupa Główna")
 
         For Each r As DataRow In p.Rows
@@ -238,7 +240,7 @@ Partial Public Class Form31
             Dim y1 = JK_Bibliotekax_4.JK_CFG.JK_CFG_Parametr_Odczytaj_Wartosci(TSCB_Wielofirmowosc.SelectedItem.value, JK_Bibliotekax_4.JK_Struktury.MyApp_CFG_Parametry_Class.MyApp_CFG_Parametry_Enum_Typ.Parametr_Program, "JK_Form_KomprsjaZdjec_", 1)
 
 
-            For Each y2() In y1
+            For Each y2 As String() In y1
                 Select Case y2(0)
                     Case "JK_Form_KomprsjaZdjec_"
                         KompresujZdjecia = IIf(y2(1) = "1", True, False)

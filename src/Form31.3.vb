@@ -281,32 +281,27 @@ Partial Public Class Form31
         ' Both registry values must be numeric, or the conversion throws.
         wPierwszy = Rejestr_Odczytaj("Generator EAN - wartość początkowa", False).ToString.Trim
         wOstatni = Rejestr_Odczytaj("Generator EAN - wartość końcowa", False).ToString.Trim
-        ' The bounds are exclusive and compared as strings. This matches numeric order only
+        ' The bounds are inclusive and compared as strings. This matches numeric order only
         ' because the length is fixed at 13.
-        Dim wTabela As DataTable = Tabela_Select("max(TwE_EAN) as EAN", "cdn.TwrEan", "TwE_EAN> '" & wPierwszy & "' and TwE_EAN< '" & wOstatni & "' and LEN(TwE_EAN)=13", "", False, 0)
+        Dim wTabela As DataTable = Tabela_Select("max(TwE_EAN) as EAN", "cdn.TwrEan", "TwE_EAN>= '" & wPierwszy & "' and TwE_EAN<= '" & wOstatni & "' and LEN(TwE_EAN)=13", "", False, 0)
 
         wMaxNrEAN = 0
         For Each wTowar In pTowary_Class.Towary
             If IsNothing(wTowar.EAN) OrElse wTowar.EAN.Trim = "" Then wTowar.EAN = "0"
 
-            ' Blank EANs count as 0, and non-numeric EANs are ignored.
-            If IsNothing(wTowar.EAN) = False AndAlso IsNumeric(wTowar.EAN) = True AndAlso wMaxNrEAN < CType(wTowar.EAN, Int64) Then wMaxNrEAN = wTowar.EAN
+            ' Blank EANs count as 0; non-numeric EANs and EANs outside the range are ignored.
+            If IsNothing(wTowar.EAN) = False AndAlso IsNumeric(wTowar.EAN) = True AndAlso CType(wTowar.EAN, Int64) >= wPierwszy AndAlso CType(wTowar.EAN, Int64) <= wOstatni AndAlso wMaxNrEAN < CType(wTowar.EAN, Int64) Then wMaxNrEAN = wTowar.EAN
         Next
-        If wTabela.Rows.Count = 0 OrElse IsDBNull(wTabela.Rows(0).Item("EAN")) Then
-            If wMaxNrEAN > wPierwszy Then
-                wEAN = wMaxNrEAN
-            Else
-                wEAN = wPierwszy
-            End If
+        If wTabela.Rows.Count > 0 AndAlso Not IsDBNull(wTabela.Rows(0).Item("EAN")) AndAlso CLng(wTabela.Rows(0).Item("EAN")) > wMaxNrEAN Then
+            wMaxNrEAN = wTabela.Rows(0).Item("EAN")
+        End If
+        If wMaxNrEAN = 0 Then
+            ' No EAN of the range is used yet: the range starts with its first value.
+            wEAN = wPierwszy
         Else
-            If wMaxNrEAN > CLng(wTabela.Rows(0).Item("EAN")) Then
-                wEAN = wMaxNrEAN
-            Else
-                wEAN = wTabela.Rows(0).Item("EAN")
-            End If
             ' The check digit is dropped and the rest is incremented. For example, 2000000000015
             ' gives 200000000001, plus 1 is 200000000002, which goes to JK_Generuj_EAN.
-            wEAN = CType(Mid(wEAN.ToString, 1, 12), Int64) + 1
+            wEAN = CType(Mid(wMaxNrEAN.ToString, 1, 12), Int64) + 1
             wEAN = JK_Generuj_EAN(wEAN)
         End If
         Return wEAN

@@ -79,7 +79,7 @@ Partial Public Class Form31 : Inherits JK_Bibliotekax_4.Form_Pusta
     End Sub
 
 
-    Private Sub JK_CheckBox2_Load(e As System.EventArgs) Handles Kopiuj_Kod_NrKatalogowy.Checked_Event
+    Private Sub JK_CheckBox2_Load(e As System.EventArgs) Handles Kopiuj_EAN_Kod.Checked_Event
         Call Dzialania_Zapisz(Kopiuj_EAN_Kod)
     End Sub
 

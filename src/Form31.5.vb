@@ -62,7 +62,7 @@ Partial Public Class Form31
                 ' These copies run after the EAN may have replaced the product code. Where both
                 ' options are on, the EAN copies on the next lines overwrite the supplier code and
                 ' the catalogue number.
-                If JK_CheckBox13.Checked Then If CStr(___Towar_Class.KodTowaru & "") <> "" Then ___Towar_Class.KodDostawcy = ___Towar_Class.KodTowaru
+                If Kopiuj_Kod_KDostawcy.Checked Then If CStr(___Towar_Class.KodTowaru & "") <> "" Then ___Towar_Class.KodDostawcy = ___Towar_Class.KodTowaru
                 If Kopiuj_Kod_NrKatalogowy.Checked Then If CStr(___Towar_Class.KodTowaru & "") <> "" Then ___Towar_Class.NrKatalogowy = ___Towar_Class.KodTowaru
 
                 If Kopiuj_EAN_KDostawcy.Checked Then If CStr(___Towar_Class.EAN & "") <> "" Then ___Towar_Class.KodDostawcy = ___Towar_Class.EAN

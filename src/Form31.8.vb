@@ -201,8 +201,8 @@ Partial Public Class Form31
 
         Else
             ' The setting is stored per file type index, for example "Pomijaj istniejące w
-            ' Optimie0", and per company selected in the multi-company list.
-            JK_CFG_Parametr_Zapisz_Wartosc("Pomijaj istniejące w Optimie" & ComboBox_TypPliku.SelectedIndex, IIf(JK_CheckBox_Pomijaj_W_Optimie.Checked = True, "1", "0"), TSCB_Wielofirmowosc.SelectedItem.value)
+            ' Optimie_0", and per company selected in the multi-company list.
+            JK_CFG_Parametr_Zapisz_Wartosc("Pomijaj istniejące w Optimie_" & ComboBox_TypPliku.SelectedIndex, IIf(JK_CheckBox_Pomijaj_W_Optimie.Checked = True, "1", "0"), TSCB_Wielofirmowosc.SelectedItem.value)
 
             ' The grid may not exist yet, so only the setting is saved.
             If IsNothing(x) = False Then
