@@ -225,7 +225,7 @@ Partial Public Class Form31
                         Next
 
                         ' Each item is saved in its own session. A new session is opened after
-                        ' each successful save.
+                        ' each save, and after each failed item.
                         JK_OPT_Sesja.Save()
                         wIle_Dopisano += 1
                         _Licencja_Ile_Pozycji_DEMO += 1
@@ -241,8 +241,10 @@ Partial Public Class Form31
                         JK_Reduktor_Pamieci.JK_Redukuj_Pamiec()
                     Catch ex As Exception
                         ' A failure is reported for this item only, and the loop moves on to the
-                        ' next checked row.
+                        ' next checked row. A new session drops what the failed item left in the
+                        ' old one, so the next item's Save does not store it.
                         _Bledy_Obsluga_Komunikatow_Catch("#CBłąd zakładania towaru", ex, _Tlo_Blad, _Ikona_Blad)
+                        JK_OPT_Sesja = JK_OPT_Login.CreateSession()
                     End Try
                 Next
                 If wIle_Dopisano > 0 Then

@@ -51,6 +51,9 @@ Public Module Pomocnik
     Private ReadOnly Obsluzone As New HashSet(Of Form)
 
     Private Sub Obsluz_Okna(sender As Object, e As EventArgs)
+        ' A dialog object may show the same window again: a window counts as answered only while
+        ' it stays open.
+        Obsluzone.RemoveWhere(Function(o) Not o.Visible)
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
             If Not f.Visible OrElse Obsluzone.Contains(f) Then Continue For
             If f.GetType.Name = "Form_Komunikat" Then
@@ -149,5 +152,95 @@ Public Module Pomocnik
         IO.Directory.CreateDirectory(k)
         Return k
     End Function
+
+End Module
+
+Public Module Pomocnik_Pliki
+
+    Public Function Plik(nazwa As String, tresc As String) As String
+        Dim p = IO.Path.Combine(Katalog_Testu(), nazwa)
+        IO.File.WriteAllText(p, tresc, New Text.UTF8Encoding(False))
+        Return p
+    End Function
+
+    Public Function Towar_XML(kod As String, nazwa As String, Optional reszta As String = "") As String
+        Return "<Towar><KodTowaru>" & kod & "</KodTowaru><Nazwa>" & nazwa & "</Nazwa>" & reszta & "</Towar>"
+    End Function
+
+    ''' <summary>"Otwórz plik" with the format chosen, answering the file dialog with the file.</summary>
+    Public Sub Wczytaj(f As JK_Import_Towarow.Form31, format As String, sciezka As String)
+        Dim formaty = Kontrolka(Of ComboBox)(f, "ComboBox_TypPliku")
+        If formaty.Text <> format Then formaty.SelectedItem = format
+        Pliki.Enqueue(sciezka)
+        Kontrolka(Of Button)(f, "Button_Wczytaj").PerformClick()
+        Czekaj()
+    End Sub
+
+    Public Function Towary() As JK_Bibliotekax_4.JK_Struktury.Towary_Class.Towar_Class()
+        Return JK_Import_Towarow.JK_Module_Towary.___Towary_Class.Towary
+    End Function
+
+    Public Function Towar_ERP(kod As String, nazwa As String, jm As String, Optional ean As String = "", Optional numerKat As String = "") As Integer
+        Return Wartosc("INSERT INTO CDN.Towary (Twr_Kod, Twr_Nazwa, Twr_JM, Twr_EAN, Twr_NumerKat, Twr_TwGGIDNumer) VALUES ('" & kod & "', '" & nazwa & "', '" & jm & "', '" & ean & "', '" & numerKat & "', 0); SELECT CAST(SCOPE_IDENTITY() AS int)")
+    End Function
+
+    ''' <summary>Checks the grid rows of the given codes, as the user does.</summary>
+    Public Sub Zaznacz(f As JK_Import_Towarow.Form31, ParamArray kody() As String)
+        Dim dgv = Kontrolka(Of DataGridView)(f, "DGV_Towary")
+        Dim klik = GetType(DataGridView).GetMethod("OnCellMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        For Each w As DataGridViewRow In dgv.Rows
+            If kody.Contains(w.Cells("KodTowaru").Value & "") Then klik.Invoke(dgv, {New DataGridViewCellMouseEventArgs(0, w.Index, 1, 1, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))})
+        Next
+        Czekaj(100)
+    End Sub
+
+End Module
+
+Public Module Pomocnik_Import
+
+    ''' <summary>Sets a program parameter as the parameters editor stores it.</summary>
+    Public Sub Parametr(nazwa As String, wartosc As String)
+        Using k = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\JK_Import_Towarow\Parametry")
+            k.SetValue(nazwa, wartosc)
+        End Using
+    End Sub
+
+    ''' <summary>Lines of the status window.</summary>
+    Public Function Statusy() As String()
+        Dim okno = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(o) o.GetType.Name = "Form_Status")
+        If okno Is Nothing Then Return {}
+        Return Kontrolka(Of ListBox)(okno, "ListBox_Opisy").Items.Cast(Of Object).Select(Function(o) o.ToString).ToArray
+    End Function
+
+    Private Serwer As Net.HttpListener
+
+    ''' <summary>Serves a small PNG picture at http://127.0.0.1:18777/(name).</summary>
+    Public Function Adres_Zdjecia(nazwa As String) As String
+        If Serwer Is Nothing Then
+            Dim png As New IO.MemoryStream
+            Using b As New Drawing.Bitmap(4, 4)
+                b.Save(png, Drawing.Imaging.ImageFormat.Png)
+            End Using
+            Serwer = New Net.HttpListener
+            Serwer.Prefixes.Add("http://127.0.0.1:18777/")
+            Serwer.Start()
+            Dim watek As New Threading.Thread(Sub()
+                                                  Do
+                                                      Dim k = Serwer.GetContext()
+                                                      k.Response.ContentType = "image/png"
+                                                      k.Response.OutputStream.Write(png.ToArray, 0, CInt(png.Length))
+                                                      k.Response.Close()
+                                                  Loop
+                                              End Sub) With {.IsBackground = True}
+            watek.Start()
+        End If
+        Return "http://127.0.0.1:18777/" & nazwa
+    End Function
+
+    ''' <summary>"Rozpocznij import" on the checked goods.</summary>
+    Public Sub Importuj(f As JK_Import_Towarow.Form31)
+        Kontrolka(Of Button)(f, "Button_Zapisz").PerformClick()
+        Czekaj()
+    End Sub
 
 End Module

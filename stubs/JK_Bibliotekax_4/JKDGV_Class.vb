@@ -145,7 +145,7 @@ Namespace JK_Bibliotekax_4
                 Dim wt As New List(Of Object) From {i + 1, wiersz(wiersz.Count - 1)}
                 For Each f As FieldInfo In _Pola
                     Dim v As Object = If(el Is Nothing, Nothing, f.GetValue(el))
-                    wiersz.Add(v)
+                    wiersz.Add(If(v IsNot Nothing AndAlso f.FieldType.IsEnum, v.ToString(), v))   ' enum names; undefined values as numbers
                     wt.Add(If(v Is Nothing, DBNull.Value, If(f.FieldType.IsEnum, Convert.ChangeType(v, [Enum].GetUnderlyingType(f.FieldType)), v)))
                 Next
                 DGV.Rows.Add(wiersz.ToArray())
@@ -168,7 +168,7 @@ Namespace JK_Bibliotekax_4
             Dodaj_Kolumne("AutoIncrement_ID", GetType(Integer))
             Dodaj_Kolumne("GUID", GetType(String))
             For Each f As FieldInfo In _Pola
-                Dodaj_Kolumne(f.Name, f.FieldType)
+                Dodaj_Kolumne(f.Name, If(f.FieldType.IsEnum, GetType(String), f.FieldType))
                 _Tabela.Columns.Add(f.Name, If(f.FieldType.IsEnum, [Enum].GetUnderlyingType(f.FieldType), f.FieldType))
             Next
             For Each c As DataGridViewColumn In DGV.Columns

@@ -8,7 +8,7 @@ Namespace JK_Bibliotekax_4
     Public Class JK_CheckBox
         Inherits UserControl
 
-        Private ReadOnly _Box As New CheckBox With {.AutoSize = True, .BackColor = Color.Transparent, .Text = ""}
+        Private ReadOnly _Box As New CheckBox With {.AutoSize = False, .BackColor = Color.Transparent, .Text = "", .CheckAlign = ContentAlignment.MiddleLeft}
         Private ReadOnly _Label As New Label With {.AutoSize = False, .BackColor = Color.Transparent, .TextAlign = ContentAlignment.MiddleLeft}
         Private _ZKodu As Boolean
 
@@ -68,17 +68,17 @@ Namespace JK_Bibliotekax_4
             If Not _ZKodu Then RaiseEvent Checked_Event(EventArgs.Empty)
         End Sub
 
+        Private Const Szerokosc_Pola As Integer = 18
+
         Public Overrides Function GetPreferredSize(proposedSize As Size) As Size
-            Dim b As Size = _Box.GetPreferredSize(Size.Empty)
             Dim t As Size = TextRenderer.MeasureText(If(_Label.Text, ""), _Label.Font)
-            Return New Size(b.Width + 4 + t.Width + 4, Math.Max(b.Height, t.Height) + 4)
+            Return New Size(Szerokosc_Pola + 2 + t.Width + 4, Math.Max(18, t.Height) + 4)
         End Function
 
         Protected Overrides Sub OnLayout(e As LayoutEventArgs)
             MyBase.OnLayout(e)
-            Dim b As Size = _Box.GetPreferredSize(Size.Empty)
-            _Box.SetBounds(0, Math.Max(0, (ClientSize.Height - b.Height) \ 2), b.Width, b.Height)
-            _Label.SetBounds(b.Width + 2, 0, Math.Max(0, ClientSize.Width - b.Width - 2), ClientSize.Height)
+            _Box.SetBounds(0, 0, Szerokosc_Pola, ClientSize.Height)
+            _Label.SetBounds(Szerokosc_Pola + 2, 0, Math.Max(0, ClientSize.Width - Szerokosc_Pola - 2), ClientSize.Height)
         End Sub
 
     End Class

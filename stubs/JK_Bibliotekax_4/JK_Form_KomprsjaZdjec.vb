@@ -12,21 +12,21 @@ Namespace JK_Bibliotekax_4
         Public TSSL_Label_Tytul As New ToolStripStatusLabel With {.Name = "TSSL_Label_Tytul", .Text = "Kompresja zdjęć"}
         Public ReadOnly CheckBox_Kompresja As New CheckBox With {.Name = "CheckBox_Kompresja", .Text = "Kompresuj zdjęcia", .AutoSize = True, .Location = New Point(12, 12)}
         Public ReadOnly RadioButton_Wymiary As New RadioButton With {.Text = "według wymiarów", .AutoSize = True, .Location = New Point(10, 20)}
-        Public ReadOnly RadioButton_Waga As New RadioButton With {.Text = "według wielkości pliku", .AutoSize = True, .Location = New Point(200, 20)}
+        Public ReadOnly RadioButton_Waga As New RadioButton With {.Text = "według wielkości pliku", .AutoSize = True, .Location = New Point(190, 20)}
         Public ReadOnly RadioButton_ObaWymiary As New RadioButton With {.Text = "gdy oba wymiary są większe", .AutoSize = True, .Location = New Point(10, 20)}
-        Public ReadOnly RadioButton_JedenWymiar As New RadioButton With {.Text = "gdy jeden wymiar jest większy", .AutoSize = True, .Location = New Point(200, 20)}
+        Public ReadOnly RadioButton_JedenWymiar As New RadioButton With {.Text = "gdy jeden wymiar jest większy", .AutoSize = True, .Location = New Point(205, 20)}
         Public ReadOnly NumericUpDown_Szerokosc As New NumericUpDown With {.Maximum = 20000, .Location = New Point(130, 48), .Width = 80}
         Public ReadOnly NumericUpDown_Wysokosc As New NumericUpDown With {.Maximum = 20000, .Location = New Point(130, 76), .Width = 80}
         Public ReadOnly CheckBox_ObaWymiaryDocelowe As New CheckBox With {.Text = "dokładnie do obu wymiarów docelowych", .AutoSize = True, .Location = New Point(10, 104)}
-        Public ReadOnly NumericUpDown_WielkoscwBajtach As New NumericUpDown With {.Maximum = 100000000, .Increment = 10000, .Location = New Point(200, 288), .Width = 110}
-        Public ReadOnly NumericUpDown_Postep_Kompresji As New NumericUpDown With {.Maximum = 90, .Location = New Point(200, 316), .Width = 110}
-        Public ReadOnly TextBox_Przedrostek_Nazy_Pliku As New TextBox With {.Location = New Point(200, 344), .Width = 200}
-        Public ReadOnly Button_Zapisz As New Button With {.Name = "Button_Zapisz", .Text = "Zapisz", .Location = New Point(236, 382), .Size = New Size(80, 28)}
-        Public ReadOnly Button_Anuluj As New Button With {.Name = "Button_Anuluj", .Text = "Anuluj", .Location = New Point(322, 382), .Size = New Size(80, 28), .DialogResult = DialogResult.Cancel}
+        Public ReadOnly NumericUpDown_WielkoscwBajtach As New NumericUpDown With {.Maximum = 100000000, .Increment = 10000, .Location = New Point(220, 240), .Width = 110}
+        Public ReadOnly NumericUpDown_Postep_Kompresji As New NumericUpDown With {.Maximum = 90, .Location = New Point(220, 268), .Width = 110}
+        Public ReadOnly TextBox_Przedrostek_Nazy_Pliku As New TextBox With {.Location = New Point(220, 296), .Width = 188}
+        Public ReadOnly Button_Zapisz As New Button With {.Name = "Button_Zapisz", .Text = "Zapisz", .Location = New Point(236, 334), .Size = New Size(80, 28)}
+        Public ReadOnly Button_Anuluj As New Button With {.Name = "Button_Anuluj", .Text = "Anuluj", .Location = New Point(328, 334), .Size = New Size(80, 28), .DialogResult = DialogResult.Cancel}
 
         Public Sub New()
             Text = "Kompresja zdjęć"
-            ClientSize = New Size(420, 446)
+            ClientSize = New Size(420, 396)
             FormBorderStyle = FormBorderStyle.FixedDialog
             MaximizeBox = False : MinimizeBox = False
             StartPosition = FormStartPosition.CenterParent
@@ -40,9 +40,9 @@ Namespace JK_Bibliotekax_4
             Dim ss As New StatusStrip
             ss.Items.Add(TSSL_Label_Tytul)
             Controls.AddRange({CheckBox_Kompresja, sposob, wymiary,
-                New Label With {.Text = "Wielkość pliku (bajty):", .AutoSize = True, .Location = New Point(12, 290)}, NumericUpDown_WielkoscwBajtach,
-                New Label With {.Text = "Postęp kompresji / tolerancja (%):", .AutoSize = True, .Location = New Point(12, 318)}, NumericUpDown_Postep_Kompresji,
-                New Label With {.Text = "Przedrostek nazwy pliku:", .AutoSize = True, .Location = New Point(12, 346)}, TextBox_Przedrostek_Nazy_Pliku,
+                New Label With {.Text = "Wielkość pliku (bajty):", .AutoSize = True, .Location = New Point(12, 242)}, NumericUpDown_WielkoscwBajtach,
+                New Label With {.Text = "Postęp kompresji / tolerancja (%):", .AutoSize = True, .Location = New Point(12, 270)}, NumericUpDown_Postep_Kompresji,
+                New Label With {.Text = "Przedrostek nazwy pliku:", .AutoSize = True, .Location = New Point(12, 298)}, TextBox_Przedrostek_Nazy_Pliku,
                 Button_Zapisz, Button_Anuluj, ss})
             CancelButton = Button_Anuluj
             AddHandler Load, AddressOf Wczytaj

@@ -73,15 +73,20 @@ Namespace JK_Bibliotekax_4
 
     End Class
 
-    ''' <summary>Editor of the registered parameters: Grupa, Nazwa, Wartość (a list where options are given).</summary>
+    ''' <summary>Editor of the registered parameters: a grid of Grupa, Nazwa, Wartość. A value without options
+    ''' is edited in its cell; one with options is chosen from the list under the grid (Mono's combo-box cells
+    ''' lose their value when edited).</summary>
     Public Class Form_Parametry
         Inherits Form
 
         Public ReadOnly DGV_Parametry As New DataGridView With {.Name = "DGV_Parametry", .Dock = DockStyle.Fill, .AllowUserToAddRows = False,
-            .AllowUserToDeleteRows = False, .RowHeadersVisible = False, .SelectionMode = DataGridViewSelectionMode.CellSelect,
-            .EditMode = DataGridViewEditMode.EditOnEnter, .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill}
+            .AllowUserToDeleteRows = False, .RowHeadersVisible = False, .MultiSelect = False, .SelectionMode = DataGridViewSelectionMode.CellSelect,
+            .EditMode = DataGridViewEditMode.EditOnKeystrokeOrF2, .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill}
+        Public ReadOnly ComboBox_Opcje As New ComboBox With {.Name = "ComboBox_Opcje", .DropDownStyle = ComboBoxStyle.DropDownList, .Location = New Point(70, 10), .Width = 260, .Enabled = False}
         Public ReadOnly Button_Zapisz As New Button With {.Name = "Button_Zapisz", .Text = "Zapisz", .Size = New Size(90, 28)}
         Public ReadOnly Button_Anuluj As New Button With {.Name = "Button_Anuluj", .Text = "Anuluj", .Size = New Size(90, 28), .DialogResult = DialogResult.Cancel}
+        Private ReadOnly _Opcje As New Dictionary(Of Integer, String())
+        Private _Wypelniam As Boolean
 
         Public Sub New()
             Text = "Konfiguracja - parametry"
@@ -92,7 +97,7 @@ Namespace JK_Bibliotekax_4
             Button_Zapisz.Anchor = AnchorStyles.Top Or AnchorStyles.Right
             Button_Anuluj.Location = New Point(dol.Width - 100, 8)
             Button_Zapisz.Location = New Point(dol.Width - 196, 8)
-            dol.Controls.Add(Button_Zapisz) : dol.Controls.Add(Button_Anuluj)
+            dol.Controls.AddRange({New Label With {.Text = "Wartość:", .AutoSize = True, .Location = New Point(8, 14)}, ComboBox_Opcje, Button_Zapisz, Button_Anuluj})
             Controls.Add(DGV_Parametry) : Controls.Add(dol)
             CancelButton = Button_Anuluj
             With DGV_Parametry.Columns
@@ -106,18 +111,36 @@ Namespace JK_Bibliotekax_4
             Dim lista As New List(Of MyApp_Par_Dodatkowe_Class.Parametr)(JK_Module1.MyApp_Par_Dodatkowe.Lista)
             lista.Sort(Function(a, b) String.Compare(a.Grupa, b.Grupa, StringComparison.CurrentCulture))
             For Each p In lista
-                Dim i As Integer = DGV_Parametry.Rows.Add(p.Grupa, p.Nazwa, "")
-                Dim wartosc As String = Rejestr_Odczytaj(p.Nazwa).ToString()
+                Dim i As Integer = DGV_Parametry.Rows.Add(p.Grupa, p.Nazwa, Rejestr_Odczytaj(p.Nazwa).ToString())
                 If p.Opcje IsNot Nothing AndAlso p.Opcje.Length > 0 Then
-                    Dim cb As New DataGridViewComboBoxCell With {.FlatStyle = FlatStyle.Flat}
-                    cb.Items.AddRange(p.Opcje)
-                    If Not cb.Items.Contains(wartosc) Then cb.Items.Add(wartosc)
-                    DGV_Parametry.Rows(i).Cells("Wartosc") = cb
+                    _Opcje(i) = p.Opcje
+                    DGV_Parametry.Rows(i).Cells("Wartosc").ReadOnly = True
                 End If
-                DGV_Parametry.Rows(i).Cells("Wartosc").Value = wartosc
             Next
-            AddHandler DGV_Parametry.DataError, Sub(s, e) e.ThrowException = False
+            AddHandler DGV_Parametry.CurrentCellChanged, AddressOf Pokaz_Opcje
+            AddHandler ComboBox_Opcje.SelectedIndexChanged, AddressOf Wybrano_Opcje
             AddHandler Button_Zapisz.Click, AddressOf Zapisz
+        End Sub
+
+        ''' <summary>Fills the list under the grid with the options of the current row.</summary>
+        Private Sub Pokaz_Opcje(sender As Object, e As EventArgs)
+            Dim opcje As String() = Nothing
+            Dim c As DataGridViewCell = DGV_Parametry.CurrentCell
+            _Wypelniam = True
+            ComboBox_Opcje.Items.Clear()
+            If c IsNot Nothing AndAlso _Opcje.TryGetValue(c.RowIndex, opcje) Then
+                Dim wartosc As String = If(DGV_Parametry.Rows(c.RowIndex).Cells("Wartosc").Value, "").ToString()
+                ComboBox_Opcje.Items.AddRange(opcje)
+                If Not ComboBox_Opcje.Items.Contains(wartosc) Then ComboBox_Opcje.Items.Add(wartosc)
+                ComboBox_Opcje.SelectedItem = wartosc
+            End If
+            ComboBox_Opcje.Enabled = opcje IsNot Nothing
+            _Wypelniam = False
+        End Sub
+
+        Private Sub Wybrano_Opcje(sender As Object, e As EventArgs)
+            If _Wypelniam OrElse DGV_Parametry.CurrentCell Is Nothing OrElse ComboBox_Opcje.SelectedItem Is Nothing Then Return
+            DGV_Parametry.Rows(DGV_Parametry.CurrentCell.RowIndex).Cells("Wartosc").Value = ComboBox_Opcje.SelectedItem.ToString()
         End Sub
 
         Private Sub Zapisz(sender As Object, e As EventArgs)

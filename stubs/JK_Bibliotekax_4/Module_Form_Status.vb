@@ -69,7 +69,7 @@ Namespace JK_Bibliotekax_4
         Inherits Form
 
         Public ReadOnly ListBox_Opisy As New ListBox With {.Name = "ListBox_Opisy", .Dock = DockStyle.Fill, .HorizontalScrollbar = True,
-                                                             .DrawMode = DrawMode.OwnerDrawFixed, .IntegralHeight = False}
+                                                             .DrawMode = DrawMode.OwnerDrawFixed, .IntegralHeight = False, .BackColor = Color.White}
 
         Public Sub New()
             Text = "Status"

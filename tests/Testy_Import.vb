@@ -1,0 +1,124 @@
+' Issue: the import into the ERP ("Rozpocznij import", Form31.3/.7/.8) through the ERP stand-in.
+Public Class Testy_Import
+
+    Private Shared Function Przygotuj(tryb As String, xml As String, Optional przed As Action = Nothing) As JK_Import_Towarow.Form31
+        Wyczysc_Stan()
+        If przed IsNot Nothing Then przed()
+        Parametr("Folder tymczasowy pobranych zdjęć z linków", Katalog_Testu())
+        Parametr("Zapisuj dane binarne jako", tryb)
+        SQL("INSERT INTO CDN.DefAtrybuty (DeA_Kod, DeA_Nazwa, DeA_Format, DeA_Typ, DeA_Zalezny) VALUES ('FOTO', 'Zdjęcie', 5, 1, 0), ('KOLOR', 'Kolor', 1, 1, 0); SELECT 1")
+        Dim f = Otworz_Form31()
+        Wczytaj(f, "PROCERA_XML", Plik("import.xml", "<Towary>" & xml & "</Towary>"))
+        Zaznacz(f, Towary().Select(Function(t) t.KodTowaru & "").ToArray)
+        Return f
+    End Function
+
+    <Theory>
+    <InlineData("Atrybut")>
+    <InlineData("Link na dysku")>
+    <InlineData("Załącznik w bazie")>
+    Public Sub Import_zaklada_nowe_aktualizuje_istniejacy_i_dodaje_zdjecie(tryb As String)
+        UI(Sub()
+               Dim id1 As Integer
+               Dim f = Przygotuj(tryb,
+                   Towar_XML("IMP-1", "Nowa nazwa", "<EAN>5900000000031</EAN>") &
+                   Towar_XML("IMP-2", "Z ceną i zdjęciem", "<EAN>5900000000048</EAN><JM>szt</JM><StawkaVAT>8</StawkaVAT><Cena>12.50</Cena><GTU>GTU_02</GTU>" &
+                             "<Atrybut Kod=""KOLOR"">zielony</Atrybut><Atrybut Kod=""FOTO"">" & Adres_Zdjecia("FOTO.PNG") & "</Atrybut>") &
+                   Towar_XML("IMP-3", "Bez jednostki", "<StawkaVAT>zw</StawkaVAT>"),
+                   Sub() id1 = Towar_ERP("IMP-1", "Stara nazwa", "kg"))
+               Try
+                   Importuj(f)
+                   Assert.Empty(Komunikaty)
+                   Assert.False(JK_Bibliotekax_4.Module_Form_Status.Form_Status_Status_Blad, String.Join(vbLf, Statusy))
+                   Dim erp = SQL("SELECT Twr_TwrId, Twr_Kod, Twr_Nazwa, Twr_EAN, Twr_JM, Twr_Stawka, Twr_Flaga, Twr_KV7ID FROM CDN.Towary ORDER BY Twr_Kod")
+                   Assert.Equal({"IMP-1", "IMP-2", "IMP-3"}, erp.Rows.Cast(Of DataRow).Select(Function(r) r("Twr_Kod").ToString).ToArray)
+                   Assert.Equal(id1, CInt(erp.Rows(0)("Twr_TwrId")))
+                   Assert.Equal("Nowa nazwa", erp.Rows(0)("Twr_Nazwa"))
+                   Assert.Equal("SZT", erp.Rows(2)("Twr_JM"))
+                   Assert.Equal({8D, 1D}, {CDec(erp.Rows(1)("Twr_Stawka")), CDec(erp.Rows(2)("Twr_Flaga"))})
+                   Dim id2 = CInt(erp.Rows(1)("Twr_TwrId"))
+                   Assert.Equal(Wartosc("SELECT KV7_KV7ID FROM CDN.KodyJPKV7 WHERE KV7_Kod = 'GTU_02'"), erp.Rows(1)("Twr_KV7ID"))
+                   Assert.Equal(2, CInt(Wartosc("SELECT COUNT(*) FROM CDN.TwrEan WHERE TwE_EAN IN ('5900000000031', '5900000000048')")))
+                   Assert.Equal(12.5D, CDec(Wartosc("SELECT TwC_Wartosc FROM CDN.TwrCeny WHERE TwC_TwCNumer = 1 AND TwC_TwrID = " & id2)))
+                   Assert.Equal("zielony", Wartosc("SELECT TwA_WartoscTxt FROM CDN.TwrAtrybuty a JOIN CDN.DefAtrybuty d ON d.DeA_DeAId = a.TwA_DeAId WHERE DeA_Kod = 'KOLOR' AND TwA_TwrId = " & id2))
+                   ' The picture: its binary record, and its link to the goods as the mode stores it.
+                   Dim dab = CInt(Wartosc("SELECT DAB_DABID FROM CDN.DaneBinarne WHERE DAB_NazwaPliku = 'IMP-2_FOTO.PNG'"))
+                   Dim link = SQL("SELECT DBL_WBazie, DBL_FileMode FROM CDN.DaneBinarneLinki WHERE DBL_DABID = " & dab & " AND DBL_TwrID = " & id2)
+                   Assert.Equal(If(tryb = "Link na dysku", {0, 0}, {1, 2}), {CInt(link.Rows(0)(0)), CInt(link.Rows(0)(1))})
+                   Assert.Equal(If(tryb = "Atrybut", 1, 0), CInt(Wartosc("SELECT COUNT(*) FROM CDN.TwrAtrybuty WHERE TwA_DABID = " & dab)))
+                   ' The grid keeps the new IDs: a second run updates and adds the picture no more.
+                   Assert.DoesNotContain(0, Towary().Select(Function(t) t.TowarID))
+                   Zaznacz(f, "IMP-1", "IMP-2", "IMP-3")
+                   Importuj(f)
+                   Assert.Equal(3, CInt(Wartosc("SELECT COUNT(*) FROM CDN.Towary")))
+                   Assert.Equal(1, CInt(Wartosc("SELECT COUNT(*) FROM CDN.DaneBinarneLinki")))
+               Finally
+                   f.Close()
+               End Try
+           End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Kod_z_EAN_numeru_albo_kodu_dostawcy_a_bledna_pozycja_nie_wstrzymuje_innych()
+        UI(Sub()
+               Dim f = Przygotuj("Link na dysku",
+                   Towar_XML("ZLY-GTU", "Nieznane GTU", "<GTU>GTU_99</GTU>") &
+                   Towar_XML("", "Z EAN", "<EAN>5900000000055</EAN>") &
+                   Towar_XML("ZLY-ATR", "Nieznany atrybut", "<Atrybut Kod=""BRAK"">x</Atrybut>") &
+                   Towar_XML("", "Z numeru", "<NrKatalogowy>NK-77</NrKatalogowy>") &
+                   Towar_XML("", "Z kodu dostawcy", "<KodDostawcy>KD-88</KodDostawcy>"))
+               Try
+                   Importuj(f)
+                   Assert.Equal({"5900000000055", "KD-88", "NK-77"}, SQL("SELECT Twr_Kod FROM CDN.Towary ORDER BY Twr_Kod").Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString).ToArray)
+                   Assert.True(JK_Bibliotekax_4.Module_Form_Status.Form_Status_Status_Blad, String.Join(vbLf, Statusy))
+                   Assert.Equal(2, Statusy.Count(Function(s) s.Contains("Błąd zakładania towaru")))
+                   Assert.Contains(Statusy, Function(s) s.Contains("kodem będzie Nr Katalogowy: NK-77"))
+               Finally
+                   f.Close()
+               End Try
+           End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Brak_atrybutu_zdjec_przerywa_import()
+        UI(Sub()
+               Dim f = Przygotuj("Atrybut", Towar_XML("A-1", "Jeden"))
+               Try
+                   SQL("DELETE FROM CDN.DefAtrybuty WHERE DeA_Kod = 'FOTO'; SELECT 1")
+                   Importuj(f)
+                   Assert.Contains("Brak zdefiniowanego atrybutu [FOTO]", Assert.Single(Komunikaty))
+                   Assert.Equal(0, CInt(Wartosc("SELECT COUNT(*) FROM CDN.Towary")))
+               Finally
+                   f.Close()
+               End Try
+           End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Wersja_demo_konczy_import_po_dziesieciu_pozycjach_liczonych_miedzy_uruchomieniami()
+        UI(Sub()
+               Dim xml = String.Concat(Enumerable.Range(1, 4).Select(Function(i) Towar_XML("DEMO-" & i, "DEMO-" & i)))
+               Dim f = Przygotuj("Link na dysku", xml)
+               Try
+                   Importuj(f)
+                   Assert.True(4 = CInt(Wartosc("SELECT COUNT(*) FROM CDN.Towary")), String.Join(vbLf, Statusy))
+               Finally
+                   f.Close()
+               End Try
+               ' The next start knows the 4 items used: 6 more are allowed, then the message.
+               For Each i In {1, 2}
+                   f = Otworz_Form31()
+                   Try
+                       Wczytaj(f, "PROCERA_XML", Plik("demo.xml", "<Towary>" & xml.Replace("DEMO-", "DEMO" & i & "-") & "</Towary>"))
+                       Zaznacz(f, Towary().Select(Function(t) t.KodTowaru).ToArray)
+                       Importuj(f)
+                   Finally
+                       f.Close()
+                   End Try
+               Next
+               Assert.True(10 = CInt(Wartosc("SELECT COUNT(*) FROM CDN.Towary")), String.Join(vbLf, Statusy) & String.Join(vbLf, Komunikaty))
+               Assert.Single(Komunikaty)
+           End Sub)
+    End Sub
+
+End Class

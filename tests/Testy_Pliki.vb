@@ -1,0 +1,132 @@
+' Issue: load goods from files (PROCERA_XML, Silva_XLS) and Form4's list of formats and file test.
+Public Class Testy_Pliki
+
+    <Fact>
+    Public Sub PROCERA_XML_wypelnia_liste_i_dopasowuje_towary_ERP_po_kodzie_EAN_i_numerze_katalogowym()
+        UI(Sub()
+               Wyczysc_Stan()
+               Dim id1 = Towar_ERP("KOD-1", "Po kodzie", "kg")
+               Dim id2 = Towar_ERP("ERP-2", "Po EAN", "op")
+               SQL("INSERT INTO CDN.TwrEan (TwE_TwrId, TwE_EAN, TwE_JM) VALUES (" & id2 & ", '5900000000017', 'op'); SELECT 1")
+               Dim id3 = Towar_ERP("ERP-3", "Po numerze", "m", "", "NK-3")
+               Dim id4 = Towar_ERP("ERP-4", "Nie ten", "szt")
+               Dim xml = "<Towary>" &
+                   Towar_XML("KOD-1", "Pierwszy", "<StawkaVAT>23</StawkaVAT><Cena>12.50</Cena>") &
+                   Towar_XML("", "Drugi", "<EAN>5900000000017</EAN><StawkaVAT>zw</StawkaVAT>") &
+                   Towar_XML("", "Trzeci", "<NrKatalogowy>NK-3</NrKatalogowy><Atrybut Kod=""KOLOR"">czerwony</Atrybut>") &
+                   Towar_XML("NOWY-4", "Czwarty", "<JM>szt</JM><StawkaVAT>np</StawkaVAT>") & "</Towary>"
+               Dim f = Otworz_Form31()
+               Try
+                   Wczytaj(f, "PROCERA_XML", Plik("towary.xml", xml))
+                   Assert.Empty(Komunikaty)
+                   Dim t = Towary()
+                   Assert.Equal(4, t.Length)
+                   Assert.Equal(4, Kontrolka(Of DataGridView)(f, "DGV_Towary").Rows.Count)
+                   Assert.Equal({id1, id2, id3, 0}, t.Select(Function(w) w.TowarID).ToArray)
+                   Assert.Equal({"kg", "op", "m", "szt"}, t.Select(Function(w) w.JM).ToArray)
+                   Assert.Equal(12.5D, t(0).Cena)
+                   Assert.Equal(JK_Bibliotekax_4.JK_Struktury.StawkaVAT_Flaga_Enum.ZW, t(1).StawkaVAT_FLAGA)
+                   Assert.Equal(JK_Bibliotekax_4.JK_Struktury.StawkaVAT_Flaga_Enum.NP, t(3).StawkaVAT_FLAGA)
+                   Assert.Equal("czerwony", t(2).Atrybuty.Single(Function(a) a.Kod = "KOLOR").Wartosc)
+                   Assert.Equal(4, t.Select(Function(w) w.GUID).Distinct.Count)
+               Finally
+                   f.Close()
+               End Try
+           End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Silva_XLS_wypelnia_liste_z_arkusza()
+        UI(Sub()
+               Wyczysc_Stan()
+               Dim f = Otworz_Form31()
+               Try
+                   Wczytaj(f, "Silva_XLS", IO.Path.GetFullPath("dane/silva.xlsx"))
+                   Assert.Empty(Komunikaty)
+                   Dim t = Towary()
+                   Assert.Equal({"SIL-001", "SIL-002"}, t.Select(Function(w) w.KodTowaru).ToArray)
+                   Assert.Equal("Nakrętka M6 Silva", t(1).Nazwa)
+                   Assert.Equal("5901234123457", t(0).EAN)
+                   Assert.Equal({1.25D, 0.4D}, t.Select(Function(w) w.Cena).ToArray)
+                   Assert.Equal({23D, 8D}, t.Select(Function(w) w.StawkaVAT).ToArray)
+                   Assert.Equal(2, Kontrolka(Of DataGridView)(f, "DGV_Towary").Rows.Count)
+               Finally
+                   f.Close()
+               End Try
+           End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Dwa_towary_ERP_pasujace_do_jednej_pozycji_daja_ostrzezenie_z_oboma_kodami()
+        UI(Sub()
+               Wyczysc_Stan()
+               Towar_ERP("DUB-A", "Pierwszy dubel", "szt")
+               Towar_ERP("DUB-B", "Drugi dubel", "szt", "5900000000024")
+               Dim f = Otworz_Form31()
+               Try
+                   Wczytaj(f, "PROCERA_XML", Plik("dubel.xml", "<Towary>" & Towar_XML("DUB-A", "Z pliku", "<EAN>5900000000024</EAN>") & "</Towary>"))
+                   Dim k = Assert.Single(Komunikaty)
+                   Assert.Contains("więcej niż jeden", k)
+                   Assert.Contains("DUB-A", k)
+                   Assert.Contains("DUB-B", k)
+               Finally
+                   f.Close()
+               End Try
+           End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Plik_innego_formatu_daje_komunikat_o_zlym_typie_pliku()
+        UI(Sub()
+               Wyczysc_Stan()
+               Dim f = Otworz_Form31()
+               Try
+                   Wczytaj(f, "PROCERA_XML", Plik("inny.xml", "<Faktura><Pozycja/></Faktura>"))
+                   Assert.Contains("zły typ pliku", Assert.Single(Komunikaty))
+                   Wczytaj(f, "PROCERA_XML", Plik("nie_xml.txt", "KOD;NAZWA"))
+                   Assert.Equal(2, Komunikaty.Count)
+                   Assert.Equal(0, Kontrolka(Of DataGridView)(f, "DGV_Towary").Rows.Count)
+               Finally
+                   f.Close()
+               End Try
+           End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Lista_formatow_zapisuje_wybor_a_test_pliku_rozpoznaje_PROCERA_XML()
+        UI(Sub()
+               Wyczysc_Stan()
+               Dim f = Otworz_Form31()
+               Try
+                   ' Form4 as the status-bar icon opens it: untick all, tick Silva_XLS, save.
+                   Okno = Sub(okno)
+                              Dim dgv = Kontrolka(Of DataGridView)(okno, "DGV")
+                              Kontrolka(Of Button)(okno, "Button_UnCheckAll").PerformClick()
+                              GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dgv, {New DataGridViewCellEventArgs(0, 1)})
+                              Kontrolka(Of Button)(okno, "Button_Zapisz").PerformClick()
+                          End Sub
+                   f.Konfiguracja_Call()
+                   Assert.Equal({"Silva_XLS"}, Kontrolka(Of ComboBox)(f, "ComboBox_TypPliku").Items.Cast(Of Object).Select(Function(o) o.ToString).ToArray)
+               Finally
+                   f.Close()
+               End Try
+
+               Dim xml = Plik("dobry.xml", "<Towary>" & Towar_XML("T1", "Test") & "</Towary>")
+               For Each plikTestu In {xml, Plik("zly.xml", "<Inne/>")}
+                   Dim f4 As New JK_Import_Towarow.Form4 With {._Baza = Firma, .Czy_Testowanie = True}
+                   f4.Show()
+                   Try
+                       Czekaj(200)
+                       Pliki.Enqueue(plikTestu)
+                       Kontrolka(Of Button)(f4, "Button_Testuj_Plik").PerformClick()
+                       Czekaj(200)
+                       Dim dgv = Kontrolka(Of DataGridView)(f4, "DGV")
+                       Assert.Equal(If(plikTestu = xml, "OK", "Błąd struktury!"), dgv.Rows(0).Cells("DGV_Formaty_Test").Value)
+                   Finally
+                       f4.Close()
+                   End Try
+               Next
+           End Sub)
+    End Sub
+
+End Class
