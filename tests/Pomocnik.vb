@@ -244,3 +244,21 @@ Public Module Pomocnik_Import
     End Sub
 
 End Module
+
+Public Module Pomocnik_Dzialania
+
+    ''' <summary>The user clicks an action box (JK_CheckBox): its inner box changes.</summary>
+    Public Sub Kliknij(f As Control, nazwa As String)
+        Dim pole = Kontrolka(Of Control)(f, nazwa).Controls.OfType(Of CheckBox).First
+        pole.Checked = Not pole.Checked
+    End Sub
+
+    Public Function Zaznaczone(f As Control, nazwa As String) As Boolean
+        Return Kontrolka(Of JK_Bibliotekax_4.JK_CheckBox)(f, nazwa).Checked
+    End Function
+
+    Public Function Towar(kod As String) As JK_Bibliotekax_4.JK_Struktury.Towary_Class.Towar_Class
+        Return Towary().Single(Function(t) t.KodTowaru = kod)
+    End Function
+
+End Module

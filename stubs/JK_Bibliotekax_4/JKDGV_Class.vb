@@ -136,6 +136,7 @@ Namespace JK_Bibliotekax_4
             _Tabela.Rows.Clear()
             Dim poleGuid As FieldInfo = typ.GetField("GUID")
             Dim n As Integer = If(dane Is Nothing, 0, dane.Length)
+            Dim wiersze As New List(Of DataGridViewRow)(n)
             For i As Integer = 0 To n - 1
                 Dim el As Object = dane.GetValue(i)
                 Dim wiersz As New List(Of Object)
@@ -148,9 +149,12 @@ Namespace JK_Bibliotekax_4
                     wiersz.Add(If(v IsNot Nothing AndAlso f.FieldType.IsEnum, v.ToString(), v))   ' enum names; undefined values as numbers
                     wt.Add(If(v Is Nothing, DBNull.Value, If(f.FieldType.IsEnum, Convert.ChangeType(v, [Enum].GetUnderlyingType(f.FieldType)), v)))
                 Next
-                DGV.Rows.Add(wiersz.ToArray())
+                Dim r As New DataGridViewRow
+                r.CreateCells(DGV, wiersz.ToArray())
+                wiersze.Add(r)
                 _Tabela.Rows.Add(wt.ToArray())
             Next
+            DGV.Rows.AddRange(wiersze.ToArray())   ' one AddRange: Mono's Rows.Add per row is very slow
             Filtruj()
         End Sub
 

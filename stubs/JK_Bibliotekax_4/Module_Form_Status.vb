@@ -23,7 +23,7 @@ Namespace JK_Bibliotekax_4
             End If
             If Not _Okno.Visible Then _Okno.Show()
             _Okno.ListBox_Opisy.TopIndex = Math.Max(0, _Okno.ListBox_Opisy.Items.Count - 1)
-            _Okno.ListBox_Opisy.Refresh()
+            _Okno.Refresh()
         End Sub
 
         ''' <summary>A debug line: only to the debug output.</summary>
