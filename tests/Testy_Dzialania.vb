@@ -156,6 +156,7 @@ Public Class Testy_Dzialania
                    Assert.Equal({1, 1}, {grupy.Nodes.Count, grupy.Nodes(0).Nodes.Count})
                    Assert.Equal("[DRU] Grupa drugiej", grupy.Nodes(0).Nodes(0).Text)
                    Assert.Equal(2, Kontrolka(Of ComboBox)(f, "ComboBox_TypPliku").Items.Count)
+                   Assert.Equal("PROCERA_XML", Kontrolka(Of ComboBox)(f, "ComboBox_TypPliku").Text)
                Finally
                    f.Close()
                End Try
