@@ -139,13 +139,17 @@ Public Module Pomocnik
         Okno = Nothing
     End Sub
 
-    ''' <summary>Starts the main window as the program does and lets it load.</summary>
-    Public Function Otworz_Form31() As JK_Import_Towarow.Form31
+    ''' <summary>Starts the main window as the program does, lets it load, runs the steps on it and closes it.</summary>
+    Public Sub Z_Form31(kroki As Action(Of JK_Import_Towarow.Form31))
         Dim f As New JK_Import_Towarow.Form31
         f.Show()
-        Czekaj(500)
-        Return f
-    End Function
+        Try
+            Czekaj(500)
+            kroki(f)
+        Finally
+            f.Close()
+        End Try
+    End Sub
 
     Public Function Katalog_Testu() As String
         Dim k = IO.Path.Combine(IO.Path.GetTempPath(), "jk_testy_" & Guid.NewGuid.ToString("N").Substring(0, 8))

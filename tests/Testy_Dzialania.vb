@@ -12,8 +12,7 @@ Public Class Testy_Dzialania
                Wyczysc_Stan()
                Dim knt = CInt(Wartosc("INSERT INTO CDN.Kontrahenci (Knt_Kod, Knt_Nazwa1, Knt_Nip, Knt_Nieaktywny) VALUES ('DOST', 'Dostawca', '', 0); SELECT CAST(SCOPE_IDENTITY() AS int)"))
                SQL("INSERT INTO CDN.TwrGrupy (TwG_GIDTyp, TwG_GIDNumer, TwG_GrOTyp, TwG_GrONumer, TwG_Kod, TwG_Nazwa) VALUES (-16, 5, -16, 0, 'NARZ', 'Narzędzia'); SELECT 1")
-               Dim f = Otworz_Form31()
-               Try
+               Z_Form31(Sub(f)
                    Wczytaj(f, "PROCERA_XML", Trzy_Towary())
                    For Each pole In {"TowraUsluga", "Kopiuj_Kod_KDostawcy", "Kopiuj_Kod_NrKatalogowy", "UstawVAT", "UstawJM", "UstawGTU", "UstawDostawce", "Ustaw_GrTow", "FormatCalkowity", "UstawMPP"}
                        Kliknij(f, pole)
@@ -46,9 +45,7 @@ Public Class Testy_Dzialania
                    ' "wyczyść działania" empties the action boxes.
                    Kontrolka(Of Button)(f, "Button_Clear_Dzialania").PerformClick()
                    Assert.False(Zaznaczone(f, "UstawVAT") OrElse Zaznaczone(f, "Kopiuj_Kod_KDostawcy"))
-               Finally
-                   f.Close()
-               End Try
+                        End Sub)
            End Sub)
     End Sub
 
@@ -56,8 +53,7 @@ Public Class Testy_Dzialania
     Public Sub Generuj_EAN_daje_kolejne_numery_zakresu_po_najwyzszym_z_bazy_i_listy()
         UI(Sub()
                Wyczysc_Stan()
-               Dim f = Otworz_Form31()
-               Try
+               Z_Form31(Sub(f)
                    Kliknij(f, "Generuj_EAN")
                    Wczytaj(f, "PROCERA_XML", Trzy_Towary())
                    Zaznacz(f, "A2", "A3")
@@ -70,9 +66,7 @@ Public Class Testy_Dzialania
                    Zaznacz(f, "A2", "A3")
                    Kontrolka(Of Button)(f, "Button_WykonajDzialania").PerformClick()
                    Assert.Equal({"5901234123457", "2000000000060", "2000000000077"}, Towary.Select(Function(t) t.EAN).ToArray)
-               Finally
-                   f.Close()
-               End Try
+                        End Sub)
            End Sub)
     End Sub
 
@@ -81,9 +75,8 @@ Public Class Testy_Dzialania
         UI(Sub()
                Wyczysc_Stan()
                SQL("INSERT INTO CDN.TwrGrupy (TwG_GIDTyp, TwG_GIDNumer, TwG_GrOTyp, TwG_GrONumer, TwG_Kod, TwG_Nazwa) VALUES (-16, 7, -16, 0, 'CHEM', 'Chemia'); SELECT 1")
-               Dim f = Otworz_Form31()
-               Dim formaty = Kontrolka(Of ComboBox)(f, "ComboBox_TypPliku")
-               Try
+               Z_Form31(Sub(f)
+                   Dim formaty = Kontrolka(Of ComboBox)(f, "ComboBox_TypPliku")
                    Assert.Equal("PROCERA_XML", formaty.Text)
                    For Each pole In {"Kopiuj_EAN_Kod", "Generuj_EAN", "UstawVAT", "JK_CheckBox_Pomijaj_W_Optimie"}
                        Kliknij(f, pole)
@@ -96,16 +89,11 @@ Public Class Testy_Dzialania
                    Assert.False(Zaznaczone(f, "Kopiuj_EAN_Kod") OrElse Zaznaczone(f, "JK_CheckBox_Pomijaj_W_Optimie"))
                    formaty.SelectedItem = "PROCERA_XML"
                    Sprawdz_Opcje(f)
-               Finally
-                   f.Close()
-               End Try
-               f = Otworz_Form31()
-               Try
+                        End Sub)
+               Z_Form31(Sub(f)
                    Assert.Equal("PROCERA_XML", Kontrolka(Of ComboBox)(f, "ComboBox_TypPliku").Text)
                    Sprawdz_Opcje(f)
-               Finally
-                   f.Close()
-               End Try
+                        End Sub)
            End Sub)
     End Sub
 
@@ -123,17 +111,14 @@ Public Class Testy_Dzialania
         UI(Sub()
                Wyczysc_Stan()
                Towar_ERP("A2", "Już w ERP", "szt")
-               Dim f = Otworz_Form31()
-               Try
+               Z_Form31(Sub(f)
                    Wczytaj(f, "PROCERA_XML", Trzy_Towary())
                    Dim dgv = Kontrolka(Of DataGridView)(f, "DGV_Towary")
                    Kliknij(f, "JK_CheckBox_Pomijaj_W_Optimie")
                    Assert.Equal({"A1", "A3"}, dgv.Rows.Cast(Of DataGridViewRow).Where(Function(w) w.Visible).Select(Function(w) w.Cells("KodTowaru").Value.ToString).ToArray)
                    Kliknij(f, "JK_CheckBox_Pomijaj_W_Optimie")
                    Assert.Equal(3, dgv.Rows.Cast(Of DataGridViewRow).Count(Function(w) w.Visible))
-               Finally
-                   f.Close()
-               End Try
+                        End Sub)
            End Sub)
     End Sub
 
@@ -146,8 +131,7 @@ Public Class Testy_Dzialania
                SQL("INSERT INTO CDN.Kontrahenci (Knt_Kod, Knt_Nazwa1, Knt_Nip, Knt_Nieaktywny) VALUES ('D2', 'Dostawca drugiej', '', 0); SELECT 1", Druga)
                SQL("INSERT INTO CDN.TwrGrupy (TwG_GIDTyp, TwG_GIDNumer, TwG_GrOTyp, TwG_GrONumer, TwG_Kod, TwG_Nazwa) VALUES (-16, 9, -16, 0, 'DRU', 'Grupa drugiej'); SELECT 1", Druga)
                SQL("INSERT INTO CDN.TwrGrupy (TwG_GIDTyp, TwG_GIDNumer, TwG_GrOTyp, TwG_GrONumer, TwG_Kod, TwG_Nazwa) VALUES (-16, 5, -16, 0, 'NARZ', 'Narzędzia'); SELECT 1")
-               Dim f = Otworz_Form31()
-               Try
+               Z_Form31(Sub(f)
                    Dim grupy = Kontrolka(Of TreeView)(f, "TreeView_Grupy")
                    Assert.Equal({1, 1}, {grupy.Nodes.Count, grupy.Nodes(0).Nodes.Count})
                    f.TSCB_Wielofirmowosc.SelectedIndex = f.TSCB_Wielofirmowosc.FindStringExact("Firma Druga")
@@ -157,9 +141,7 @@ Public Class Testy_Dzialania
                    Assert.Equal("[DRU] Grupa drugiej", grupy.Nodes(0).Nodes(0).Text)
                    Assert.Equal(2, Kontrolka(Of ComboBox)(f, "ComboBox_TypPliku").Items.Count)
                    Assert.Equal("PROCERA_XML", Kontrolka(Of ComboBox)(f, "ComboBox_TypPliku").Text)
-               Finally
-                   f.Close()
-               End Try
+                        End Sub)
            End Sub)
     End Sub
 
@@ -167,14 +149,11 @@ Public Class Testy_Dzialania
     Public Sub Konfiguracja_kompresji_zdjec_wymaga_wersji_PLUS()
         UI(Sub()
                Wyczysc_Stan()
-               Dim f = Otworz_Form31()
-               Try
+               Z_Form31(Sub(f)
                    Kontrolka(Of Button)(f, "Button_KNF_Kompresja_Zdjec").PerformClick()
                    Czekaj()
                    Assert.Contains("dostępna od wersji PLUS", Assert.Single(Komunikaty))
-               Finally
-                   f.Close()
-               End Try
+                        End Sub)
            End Sub)
     End Sub
 

@@ -1,17 +1,19 @@
 ' Issue: the import into the ERP ("Rozpocznij import", Form31.3/.7/.8) through the ERP stand-in.
 Public Class Testy_Import
 
-    Private Shared Function Przygotuj(tryb As String, xml As String, Optional przed As Action = Nothing) As JK_Import_Towarow.Form31
+    ''' <summary>The ERP with the attributes KOLOR and FOTO (a picture), the photo parameters.</summary>
+    Private Shared Sub Przygotuj(tryb As String)
         Wyczysc_Stan()
-        If przed IsNot Nothing Then przed()
         Parametr("Folder tymczasowy pobranych zdjęć z linków", Katalog_Testu())
         Parametr("Zapisuj dane binarne jako", tryb)
         SQL("INSERT INTO CDN.DefAtrybuty (DeA_Kod, DeA_Nazwa, DeA_Format, DeA_Typ, DeA_Zalezny) VALUES ('FOTO', 'Zdjęcie', 5, 1, 0), ('KOLOR', 'Kolor', 1, 1, 0); SELECT 1")
-        Dim f = Otworz_Form31()
+    End Sub
+
+    ''' <summary>Loads the goods of the XML and checks them all.</summary>
+    Private Shared Sub Wczytaj_i_zaznacz(f As JK_Import_Towarow.Form31, xml As String)
         Wczytaj(f, "PROCERA_XML", Plik("import.xml", "<Towary>" & xml & "</Towary>"))
         Zaznacz(f, Towary().Select(Function(t) t.KodTowaru & "").ToArray)
-        Return f
-    End Function
+    End Sub
 
     <Theory>
     <InlineData("Atrybut")>
@@ -19,14 +21,14 @@ Public Class Testy_Import
     <InlineData("Załącznik w bazie")>
     Public Sub Import_zaklada_nowe_aktualizuje_istniejacy_i_dodaje_zdjecie(tryb As String)
         UI(Sub()
-               Dim id1 As Integer
-               Dim f = Przygotuj(tryb,
-                   Towar_XML("IMP-1", "Nowa nazwa", "<EAN>5900000000031</EAN>") &
-                   Towar_XML("IMP-2", "Z ceną i zdjęciem", "<EAN>5900000000048</EAN><JM>szt</JM><StawkaVAT>8</StawkaVAT><Cena>12.50</Cena><GTU>GTU_02</GTU>" &
-                             "<Atrybut Kod=""KOLOR"">zielony</Atrybut><Atrybut Kod=""FOTO"">" & Adres_Zdjecia("FOTO.PNG") & "</Atrybut>") &
-                   Towar_XML("IMP-3", "Bez jednostki", "<StawkaVAT>zw</StawkaVAT>"),
-                   Sub() id1 = Towar_ERP("IMP-1", "Stara nazwa", "kg"))
-               Try
+               Przygotuj(tryb)
+               Dim id1 = Towar_ERP("IMP-1", "Stara nazwa", "kg")
+               Z_Form31(Sub(f)
+                   Wczytaj_i_zaznacz(f,
+                       Towar_XML("IMP-1", "Nowa nazwa", "<EAN>5900000000031</EAN>") &
+                       Towar_XML("IMP-2", "Z ceną i zdjęciem", "<EAN>5900000000048</EAN><JM>szt</JM><StawkaVAT>8</StawkaVAT><Cena>12.50</Cena><GTU>GTU_02</GTU>" &
+                                 "<Atrybut Kod=""KOLOR"">zielony</Atrybut><Atrybut Kod=""FOTO"">" & Adres_Zdjecia("FOTO.PNG") & "</Atrybut>") &
+                       Towar_XML("IMP-3", "Bez jednostki", "<StawkaVAT>zw</StawkaVAT>"))
                    Importuj(f)
                    Assert.Empty(Komunikaty)
                    Assert.False(JK_Bibliotekax_4.Module_Form_Status.Form_Status_Status_Blad, String.Join(vbLf, Statusy))
@@ -52,71 +54,57 @@ Public Class Testy_Import
                    Importuj(f)
                    Assert.Equal(3, CInt(Wartosc("SELECT COUNT(*) FROM CDN.Towary")))
                    Assert.Equal(1, CInt(Wartosc("SELECT COUNT(*) FROM CDN.DaneBinarneLinki")))
-               Finally
-                   f.Close()
-               End Try
+                        End Sub)
            End Sub)
     End Sub
 
     <Fact>
     Public Sub Kod_z_EAN_numeru_albo_kodu_dostawcy_a_bledna_pozycja_nie_wstrzymuje_innych()
         UI(Sub()
-               Dim f = Przygotuj("Link na dysku",
-                   Towar_XML("ZLY-GTU", "Nieznane GTU", "<GTU>GTU_99</GTU>") &
-                   Towar_XML("", "Z EAN", "<EAN>5900000000055</EAN>") &
-                   Towar_XML("ZLY-ATR", "Nieznany atrybut", "<Atrybut Kod=""BRAK"">x</Atrybut>") &
-                   Towar_XML("", "Z numeru", "<NrKatalogowy>NK-77</NrKatalogowy>") &
-                   Towar_XML("", "Z kodu dostawcy", "<KodDostawcy>KD-88</KodDostawcy>"))
-               Try
+               Przygotuj("Link na dysku")
+               Z_Form31(Sub(f)
+                   Wczytaj_i_zaznacz(f,
+                       Towar_XML("ZLY-GTU", "Nieznane GTU", "<GTU>GTU_99</GTU>") &
+                       Towar_XML("", "Z EAN", "<EAN>5900000000055</EAN>") &
+                       Towar_XML("ZLY-ATR", "Nieznany atrybut", "<Atrybut Kod=""BRAK"">x</Atrybut>") &
+                       Towar_XML("", "Z numeru", "<NrKatalogowy>NK-77</NrKatalogowy>") &
+                       Towar_XML("", "Z kodu dostawcy", "<KodDostawcy>KD-88</KodDostawcy>"))
                    Importuj(f)
                    Assert.Equal({"5900000000055", "KD-88", "NK-77"}, SQL("SELECT Twr_Kod FROM CDN.Towary ORDER BY Twr_Kod").Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString).ToArray)
                    Assert.True(JK_Bibliotekax_4.Module_Form_Status.Form_Status_Status_Blad, String.Join(vbLf, Statusy))
                    Assert.Equal(2, Statusy.Count(Function(s) s.Contains("Błąd zakładania towaru")))
                    Assert.Contains(Statusy, Function(s) s.Contains("kodem będzie Nr Katalogowy: NK-77"))
-               Finally
-                   f.Close()
-               End Try
+                        End Sub)
            End Sub)
     End Sub
 
     <Fact>
     Public Sub Brak_atrybutu_zdjec_przerywa_import()
         UI(Sub()
-               Dim f = Przygotuj("Atrybut", Towar_XML("A-1", "Jeden"))
-               Try
-                   SQL("DELETE FROM CDN.DefAtrybuty WHERE DeA_Kod = 'FOTO'; SELECT 1")
+               Przygotuj("Atrybut")
+               SQL("DELETE FROM CDN.DefAtrybuty WHERE DeA_Kod = 'FOTO'; SELECT 1")
+               Z_Form31(Sub(f)
+                   Wczytaj_i_zaznacz(f, Towar_XML("A-1", "Jeden"))
                    Importuj(f)
                    Assert.Contains("Brak zdefiniowanego atrybutu [FOTO]", Assert.Single(Komunikaty))
                    Assert.Equal(0, CInt(Wartosc("SELECT COUNT(*) FROM CDN.Towary")))
-               Finally
-                   f.Close()
-               End Try
+                        End Sub)
            End Sub)
     End Sub
 
     <Fact>
     Public Sub Wersja_demo_konczy_import_po_dziesieciu_pozycjach_liczonych_miedzy_uruchomieniami()
         UI(Sub()
-               Dim xml = String.Concat(Enumerable.Range(1, 4).Select(Function(i) Towar_XML("DEMO-" & i, "DEMO-" & i)))
-               Dim f = Przygotuj("Link na dysku", xml)
-               Try
-                   Importuj(f)
-                   Assert.True(4 = CInt(Wartosc("SELECT COUNT(*) FROM CDN.Towary")), String.Join(vbLf, Statusy))
-               Finally
-                   f.Close()
-               End Try
-               ' The next start knows the 4 items used: 6 more are allowed, then the message.
-               For Each i In {1, 2}
-                   f = Otworz_Form31()
-                   Try
-                       Wczytaj(f, "PROCERA_XML", Plik("demo.xml", "<Towary>" & xml.Replace("DEMO-", "DEMO" & i & "-") & "</Towary>"))
-                       Zaznacz(f, Towary().Select(Function(t) t.KodTowaru).ToArray)
+               Przygotuj("Link na dysku")
+               ' Each start imports 4 new goods; the third start knows the 8 items used before
+               ' and stops after 2 more, with the message.
+               For Each i In {1, 2, 3}
+                   Z_Form31(Sub(f)
+                       Wczytaj_i_zaznacz(f, String.Concat(Enumerable.Range(1, 4).Select(Function(n) Towar_XML("DEMO" & i & "-" & n, "DEMO" & i & "-" & n))))
                        Importuj(f)
-                   Finally
-                       f.Close()
-                   End Try
+                            End Sub)
                Next
-               Assert.True(10 = CInt(Wartosc("SELECT COUNT(*) FROM CDN.Towary")), String.Join(vbLf, Statusy) & String.Join(vbLf, Komunikaty))
+               Assert.Equal(10, CInt(Wartosc("SELECT COUNT(*) FROM CDN.Towary")))
                Assert.Single(Komunikaty)
            End Sub)
     End Sub

@@ -15,8 +15,7 @@ Public Class Testy_Pliki
                    Towar_XML("", "Drugi", "<EAN>5900000000017</EAN><StawkaVAT>zw</StawkaVAT>") &
                    Towar_XML("", "Trzeci", "<NrKatalogowy>NK-3</NrKatalogowy><Atrybut Kod=""KOLOR"">czerwony</Atrybut>") &
                    Towar_XML("NOWY-4", "Czwarty", "<JM>szt</JM><StawkaVAT>np</StawkaVAT>") & "</Towary>"
-               Dim f = Otworz_Form31()
-               Try
+               Z_Form31(Sub(f)
                    Wczytaj(f, "PROCERA_XML", Plik("towary.xml", xml))
                    Assert.Empty(Komunikaty)
                    Dim t = Towary()
@@ -29,9 +28,7 @@ Public Class Testy_Pliki
                    Assert.Equal(JK_Bibliotekax_4.JK_Struktury.StawkaVAT_Flaga_Enum.NP, t(3).StawkaVAT_FLAGA)
                    Assert.Equal("czerwony", t(2).Atrybuty.Single(Function(a) a.Kod = "KOLOR").Wartosc)
                    Assert.Equal(4, t.Select(Function(w) w.GUID).Distinct.Count)
-               Finally
-                   f.Close()
-               End Try
+                        End Sub)
            End Sub)
     End Sub
 
@@ -39,8 +36,7 @@ Public Class Testy_Pliki
     Public Sub Silva_XLS_wypelnia_liste_z_arkusza()
         UI(Sub()
                Wyczysc_Stan()
-               Dim f = Otworz_Form31()
-               Try
+               Z_Form31(Sub(f)
                    Wczytaj(f, "Silva_XLS", IO.Path.GetFullPath("dane/silva.xlsx"))
                    Assert.Empty(Komunikaty)
                    Dim t = Towary()
@@ -50,9 +46,7 @@ Public Class Testy_Pliki
                    Assert.Equal({1.25D, 0.4D}, t.Select(Function(w) w.Cena).ToArray)
                    Assert.Equal({23D, 8D}, t.Select(Function(w) w.StawkaVAT).ToArray)
                    Assert.Equal(2, Kontrolka(Of DataGridView)(f, "DGV_Towary").Rows.Count)
-               Finally
-                   f.Close()
-               End Try
+                        End Sub)
            End Sub)
     End Sub
 
@@ -62,16 +56,13 @@ Public Class Testy_Pliki
                Wyczysc_Stan()
                Towar_ERP("DUB-A", "Pierwszy dubel", "szt")
                Towar_ERP("DUB-B", "Drugi dubel", "szt", "5900000000024")
-               Dim f = Otworz_Form31()
-               Try
+               Z_Form31(Sub(f)
                    Wczytaj(f, "PROCERA_XML", Plik("dubel.xml", "<Towary>" & Towar_XML("DUB-A", "Z pliku", "<EAN>5900000000024</EAN>") & "</Towary>"))
                    Dim k = Assert.Single(Komunikaty)
                    Assert.Contains("więcej niż jeden", k)
                    Assert.Contains("DUB-A", k)
                    Assert.Contains("DUB-B", k)
-               Finally
-                   f.Close()
-               End Try
+                        End Sub)
            End Sub)
     End Sub
 
@@ -79,16 +70,13 @@ Public Class Testy_Pliki
     Public Sub Plik_innego_formatu_daje_komunikat_o_zlym_typie_pliku()
         UI(Sub()
                Wyczysc_Stan()
-               Dim f = Otworz_Form31()
-               Try
+               Z_Form31(Sub(f)
                    Wczytaj(f, "PROCERA_XML", Plik("inny.xml", "<Faktura><Pozycja/></Faktura>"))
                    Assert.Contains("zły typ pliku", Assert.Single(Komunikaty))
                    Wczytaj(f, "PROCERA_XML", Plik("nie_xml.txt", "KOD;NAZWA"))
                    Assert.Equal(2, Komunikaty.Count)
                    Assert.Equal(0, Kontrolka(Of DataGridView)(f, "DGV_Towary").Rows.Count)
-               Finally
-                   f.Close()
-               End Try
+                        End Sub)
            End Sub)
     End Sub
 
@@ -96,8 +84,7 @@ Public Class Testy_Pliki
     Public Sub Lista_formatow_zapisuje_wybor_a_test_pliku_rozpoznaje_PROCERA_XML()
         UI(Sub()
                Wyczysc_Stan()
-               Dim f = Otworz_Form31()
-               Try
+               Z_Form31(Sub(f)
                    ' Form4 as the status-bar icon opens it: untick all, tick Silva_XLS, save.
                    Okno = Sub(okno)
                               Dim dgv = Kontrolka(Of DataGridView)(okno, "DGV")
@@ -107,9 +94,7 @@ Public Class Testy_Pliki
                           End Sub
                    f.Konfiguracja_Call()
                    Assert.Equal({"Silva_XLS"}, Kontrolka(Of ComboBox)(f, "ComboBox_TypPliku").Items.Cast(Of Object).Select(Function(o) o.ToString).ToArray)
-               Finally
-                   f.Close()
-               End Try
+                        End Sub)
 
                Dim xml = Plik("dobry.xml", "<Towary>" & Towar_XML("T1", "Test") & "</Towary>")
                For Each plikTestu In {xml, Plik("zly.xml", "<Inne/>")}

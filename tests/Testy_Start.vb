@@ -7,8 +7,7 @@ Public Class Testy_Start
                Wyczysc_Stan()
                SQL("INSERT INTO CDN.Kontrahenci (Knt_Kod, Knt_Nazwa1, Knt_Nip, Knt_Nieaktywny) VALUES ('DOST1', 'Dostawca Pierwszy', '1234567890', 0), ('STARY', 'Nieaktywny', '', 1); SELECT 1")
                SQL("INSERT INTO CDN.TwrGrupy (TwG_GIDTyp, TwG_GIDNumer, TwG_GrOTyp, TwG_GrONumer, TwG_Kod, TwG_Nazwa) VALUES (-16, 5, -16, 0, 'NARZ', 'Narzędzia'); SELECT 1")
-               Dim f = Otworz_Form31()
-               Try
+               Z_Form31(Sub(f)
                    Assert.Equal("Edycja pozycji dokumentu", f.Text)
                    Assert.Equal("Firma Demo", f.TSCB_Wielofirmowosc.Text)
                    Dim formaty = Kontrolka(Of ComboBox)(f, "ComboBox_TypPliku")
@@ -23,9 +22,7 @@ Public Class Testy_Start
                    Assert.Equal("[NARZ] Narzędzia", grupy.Nodes("0").Nodes("5").Text)
                    Dim typy = Kontrolka(Of ComboBox)(f, "ComboBox_Towar_Uslug")
                    Assert.Equal(4, typy.Items.Count)
-               Finally
-                   f.Close()
-               End Try
+                        End Sub)
            End Sub)
     End Sub
 
