@@ -92,7 +92,7 @@ Public Class Testy_Pliki
                               GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dgv, {New DataGridViewCellEventArgs(0, 1)})
                               Kontrolka(Of Button)(okno, "Button_Zapisz").PerformClick()
                           End Sub
-                   f.Konfiguracja_Call()
+                   f.SS_Dolny.Items.Cast(Of ToolStripItem).Last.PerformClick()
                    Assert.Equal({"Silva_XLS"}, Kontrolka(Of ComboBox)(f, "ComboBox_TypPliku").Items.Cast(Of Object).Select(Function(o) o.ToString).ToArray)
                         End Sub)
 
