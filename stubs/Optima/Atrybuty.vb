@@ -33,7 +33,7 @@ Namespace CDNTwrb1
             Get
                 Dim r = _s.Db.Rows("SELECT DeA_DeAId, DeA_Kod, DeA_Format FROM CDN.DefAtrybuty WHERE " & filter)
                 If r.Count = 0 Then Throw New COMException("Nie znaleziono definicji atrybutu: " & filter)
-                Return New DefAtrybut With {.ID = CInt(r(0)(0)), .Kod = CStr(r(0)(1)), .Format = If(IsDBNull(r(0)(2)), 0, CInt(r(0)(2)))}
+                Return New DefAtrybut With {.ID = CInt(r(0)(0)), .Kod = CStr(r(0)(1)), .Format = CInt(If(r(0)(2), 0))}
             End Get
         End Property
     End Class
@@ -113,10 +113,9 @@ Namespace CDNTwrb1
             Get
                 Dim r = _s.Db.Rows("SELECT DAB_DABID, DAB_Nazwa, DAB_NazwaPliku, DAB_Sciezka, DAB_Rozmiar FROM CDN.DaneBinarne WHERE " & filter)
                 If r.Count = 0 Then Throw New COMException("Nie znaleziono danych binarnych: " & filter)
-                Dim w = Function(i As Integer) If(IsDBNull(r(0)(i)), Nothing, r(0)(i))
-                Dim d As New DanaBinarna With {.Nazwa = CStr(w(1)), .NazwaPliku = CStr(w(2)), .Sciezka = CStr(w(3))}
+                Dim d As New DanaBinarna With {.Nazwa = CStr(r(0)(1)), .NazwaPliku = CStr(r(0)(2)), .Sciezka = CStr(r(0)(3))}
                 d.ID = CInt(r(0)(0))
-                d.RozmiarWartosci = CInt(If(w(4), 0))
+                d.RozmiarWartosci = CInt(If(r(0)(4), 0))
                 Return d
             End Get
         End Property
@@ -175,7 +174,7 @@ Namespace CDNTwrb1
                                            Login.Prm("@TwrId", _t.ID))
                 End If
                 If r.Count = 0 Then Throw New COMException("Nie znaleziono załącznika towaru: " & filter)
-                Dim w = Function(i As Integer) If(IsDBNull(r(0)(i)), Nothing, r(0)(i))
+                Dim w = r(0)
                 Return New DaneBinarneLinkClass With {.TwrID = CInt(If(w(0), 0)), .DABID = CInt(If(w(1), 0)), .NazwaPliku = CStr(w(2)),
                     .Sciezka = CStr(w(3)), .WBazie = CInt(If(w(4), 0)), .FileMode = CInt(If(w(5), 0)), .Typ = CInt(If(w(6), 0)), .ESklep = CInt(If(w(7), 0))}
             End Get

@@ -63,13 +63,16 @@ Namespace CDNBase
             Return _conn
         End Function
 
-        ''' <summary>Runs sql with the parameters; returns every row as an array of column values.</summary>
+        ''' <summary>Runs sql with the parameters; returns every row as an array of column values (NULL = Nothing).</summary>
         Friend Function Rows(sql As String, ParamArray prm() As SqlParameter) As List(Of Object())
             Dim result As New List(Of Object())
             Using cmd = NewCommand(sql, prm), rd = cmd.ExecuteReader()
                 While rd.Read()
                     Dim r(rd.FieldCount - 1) As Object
                     rd.GetValues(r)
+                    For i = 0 To r.Length - 1
+                        If IsDBNull(r(i)) Then r(i) = Nothing
+                    Next
                     result.Add(r)
                 End While
             End Using

@@ -117,7 +117,7 @@ Namespace CDNTwrb1
             If wiersz Is Nothing Then Return
             _ID = CInt(wiersz(0))
             For i = 0 To Pola.GetLength(0) - 1
-                If Not IsDBNull(wiersz(i + 1)) Then CallByName(Me, Pola(i, 0), CallType.Let, wiersz(i + 1))
+                If wiersz(i + 1) IsNot Nothing Then CallByName(Me, Pola(i, 0), CallType.Let, wiersz(i + 1))
             Next
             _stare = Wartosci()
         End Sub
@@ -197,7 +197,7 @@ Namespace CDNTwrb1
                                                Login.Prm("@TwrId", _t.ID))
                     If r.Count > 0 Then
                         c.ID = CInt(r(0)(0))
-                        c.Wartosc = If(IsDBNull(r(0)(1)), 0D, CDec(r(0)(1)))
+                        c.Wartosc = CDec(If(r(0)(1), 0D))
                         c.Zmieniona = False
                     End If
                 End If
