@@ -89,8 +89,10 @@ Public Class Testy_Pliki
                    Okno = Sub(okno)
                               Dim dgv = Kontrolka(Of DataGridView)(okno, "DGV")
                               Kontrolka(Of Button)(okno, "Button_UnCheckAll").PerformClick()
-                              GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dgv, {New DataGridViewCellEventArgs(0, 1)})
-                              Kontrolka(Of Button)(okno, "Button_Zapisz").PerformClick()
+                              ' A click on Silva_XLS's check box, then on Zapisz: each control's own mouse down and up.
+                              Dim r = dgv.GetCellDisplayRectangle(0, 1, False)
+                              Klik(dgv, New Drawing.Point(r.X + r.Width \ 2, r.Y + r.Height \ 2))
+                              Klik(Kontrolka(Of Button)(okno, "Button_Zapisz"), New Drawing.Point(5, 5))
                           End Sub
                    f.SS_Dolny.Items.Cast(Of ToolStripItem).Last.PerformClick()
                    Assert.Equal({"Silva_XLS"}, Kontrolka(Of ComboBox)(f, "ComboBox_TypPliku").Items.Cast(Of Object).Select(Function(o) o.ToString).ToArray)
@@ -112,6 +114,14 @@ Public Class Testy_Pliki
                    End Try
                Next
            End Sub)
+    End Sub
+
+    ''' <summary>A left click as the window system gives it: mouse down and up at the point.</summary>
+    Private Sub Klik(kontrolka As Control, punkt As Drawing.Point)
+        Dim wndProc = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        For Each komunikat In {&H201, &H202}
+            wndProc.Invoke(kontrolka, {Message.Create(kontrolka.Handle, komunikat, New IntPtr(1), New IntPtr(punkt.Y << 16 Or punkt.X))})
+        Next
     End Sub
 
 End Class
