@@ -1,4 +1,4 @@
-' Issue: load goods from files (PROCERA_XML, Silva_XLS) and Form4's list of formats and file test.
+' Issue: load goods from files (PROCERA_XML, Silva_XLS, Fensavan_XLS) and Form4's list of formats and file test.
 Public Class Testy_Pliki
 
     <Fact>
@@ -46,6 +46,31 @@ Public Class Testy_Pliki
                    Assert.Equal({1.25D, 0.4D}, t.Select(Function(w) w.Cena).ToArray)
                    Assert.Equal({23D, 8D}, t.Select(Function(w) w.StawkaVAT).ToArray)
                    Assert.Equal(2, Kontrolka(Of DataGridView)(f, "DGV_Towary").Rows.Count)
+                        End Sub)
+           End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Fensavan_XLS_czyta_arkusz_Wydania3_z_grupa_i_atrybutem()
+        UI(Sub()
+               Wyczysc_Stan()
+               SQL("INSERT INTO CDN.TwrGrupy (TwG_GIDTyp, TwG_GIDNumer, TwG_GrOTyp, TwG_GrONumer, TwG_Kod, TwG_Nazwa) VALUES (-16, 5, -16, 0, 'NARZ', 'Narzędzia'); SELECT 1")
+               Z_Form31(Sub(f)
+                   ' The workbook's first sheet is another one; "Wydania3" is the second.
+                   JK_Import_Towarow.JK_Module_Towary.pOpenFileDialog.FileName = IO.Path.GetFullPath("dane/fensavan.xlsx")
+                   Assert.True(JK_Import_Towarow.JK_Module_Towary.Fensavan_XLS(""))
+                   Dim t = Towary()
+                   Assert.Equal({"FEN-1", "FEN-2"}, t.Select(Function(w) w.KodTowaru).ToArray)
+                   Assert.Equal({"Wkręt 4x40", "Klej 250 ml"}, t.Select(Function(w) w.Nazwa).ToArray)
+                   Assert.Equal({"stal", "butelka"}, t.Select(Function(w) w.Opis).ToArray)
+                   Assert.Equal({"PN-1", "PN-2"}, t.Select(Function(w) w.KodDostawcy).ToArray)
+                   Assert.Equal({"szt", "op"}, t.Select(Function(w) w.JM).ToArray)
+                   Assert.Equal({5, 0}, t.Select(Function(w) w.GrupaTowarowa).ToArray)
+                   Assert.Equal({"Spinacz=SP-1", "Spinacz=SP-2"}, t.Select(Function(w) w.Atrybuty.Single.Kod & "=" & w.Atrybuty.Single.Wartosc).ToArray)
+
+                   ' A workbook without the sheet "Wydania3".
+                   JK_Import_Towarow.JK_Module_Towary.pOpenFileDialog.FileName = IO.Path.GetFullPath("dane/silva.xlsx")
+                   Assert.False(JK_Import_Towarow.JK_Module_Towary.Fensavan_XLS("", True))
                         End Sub)
            End Sub)
     End Sub
