@@ -26,7 +26,7 @@ Partial Public Class Form31
         JK_Bibliotekax_4.JK_Module1.MyApp_Par_Dodatkowe.AddNew("Generator EAN - wartość końcowa", "2999999999991", "Generator EAN")
 
         JK_Bibliotekax_4.JK_Module1.MyApp_Par_Dodatkowe.AddNew("Kod atrybutu zdjęć", "FOTO", "Zdjęcia")
-        JK_Bibliotekax_4.JK_Module1.MyApp_Par_Dodatkowe.AddNew("Zapisuj dane binarne jako", "Link", "Zdjęcia", {"Atrybut", "Załącznik w bazie", "Link na dysku"})
+        JK_Bibliotekax_4.JK_Module1.MyApp_Par_Dodatkowe.AddNew("Zapisuj dane binarne jako", "Link na dysku", "Zdjęcia", {"Atrybut", "Załącznik w bazie", "Link na dysku"})
         JK_Bibliotekax_4.JK_Module1.MyApp_Par_Dodatkowe.AddNew("Folder tymczasowy zdjęć", "c:\zdjęcia", "Zdjęcia")
         JK_Bibliotekax_4.JK_Module1.MyApp_Par_Dodatkowe.AddNew("Folder tymczasowy pobranych zdjęć z linków", "c:\zdjecia_pobrane", "Zdjęcia")
 
@@ -112,6 +112,7 @@ Partial Public Class Form31
         x._Baza = TSCB_Wielofirmowosc.SelectedItem.value
         Dim y As Form4 = x
         y.ShowDialog(Me)
+        y.Dispose()
 
         ' Re-read after the dialog closes so format changes made there show at once.
         Odczytaj_Dostepne_Formaty_Plikow(TSCB_Wielofirmowosc.SelectedItem.value)
@@ -207,17 +208,22 @@ Partial Public Class Form31
         ' emptied first: it is filled again on every company switch.
         TreeView_Grupy.Nodes.Clear()
         TreeView_Grupy.Nodes.Add("0", "Grupa Główna")
+        ' Every group's node is made before any is attached, so a subgroup finds its parent
+        ' whatever the name order.
+        Dim wWezly As New Dictionary(Of String, TreeNode) From {{"0", TreeView_Grupy.Nodes("0")}}
 
         For Each r As DataRow In p.Rows
             Dim t As New TreeNode
             t.Name = r.Item("TwG_GIDNumer")
             t.Text = r.Item("nazwa")
+            wWezly(t.Name) = t
+        Next
 
-            ' Find searches the whole tree by key; a row attaches only if its parent node already
-            ' exists, and the name ordering of the query decides which rows come first.
-            Dim t2() As TreeNode = TreeView_Grupy.Nodes.Find(r.Item("TwG_GrONumer"), True)
-            If t2.Length > 0 Then t2(0).Nodes.Add(t)
-
+        ' Each row attaches under its parent's node; the name ordering of the query keeps the
+        ' order among the subgroups of one group.
+        For Each r As DataRow In p.Rows
+            Dim t2 As TreeNode = Nothing
+            If wWezly.TryGetValue(r.Item("TwG_GrONumer").ToString, t2) Then t2.Nodes.Add(wWezly(r.Item("TwG_GIDNumer").ToString))
         Next
 
     End Sub

@@ -193,11 +193,11 @@ Partial Public Class Form31
                                 If Czy_Poprawna_Nazwa_Pliku(wNazwaPliku) = False Then
                                     Throw New ArgumentException("Niepoprawna nazwa pliku: " & wNazwaPliku)
                                 End If
-                                Dim _WebClient As New System.Net.WebClient
-                                ' The folder path is joined with no separator, so _sciezka_do_foto
-                                ' must end with one.
-                                _WebClient.DownloadFile(___Towar_Class.Atrybuty(wIndex).Wartosc, _sciezka_do_foto & wNazwaPliku)
-                                _WebClient.Dispose()
+                                Using _WebClient As New System.Net.WebClient
+                                    ' The folder path is joined with no separator, so _sciezka_do_foto
+                                    ' must end with one.
+                                    _WebClient.DownloadFile(___Towar_Class.Atrybuty(wIndex).Wartosc, _sciezka_do_foto & wNazwaPliku)
+                                End Using
                                 '++++++++++++++++++++++++++++++++++++++++++++++
                                 '++++++++++++++++++++++++++++++++++++++++++++++
 

@@ -258,13 +258,11 @@ Partial Public Class Form31
                     End Select
                 Else
 
-                    Dim sr2 As New System.IO.StreamReader(pOpenFileDialog.FileName, tempEncoding2)
-                    ttext = sr2.ReadToEnd()
+                    Using sr2 As New System.IO.StreamReader(pOpenFileDialog.FileName, tempEncoding2)
+                        ttext = sr2.ReadToEnd()
+                    End Using
                     ' Every "&amp;" is replaced by a space before the text is parsed.
                     ttext = ttext.Replace("&amp;", " ")
-
-
-                    sr2.Close()
 
                     Select Case Me.ComboBox_TypPliku.Text
                         Case "PROCERA_XML"

@@ -181,6 +181,8 @@ Partial Public Class Form31
 
             ' Each clause starts with " or"; only the first is removed, leaving "(a) or (b)".
             If Mid([Select], 1, 3) = " or" Then [Select] = Mid([Select], 4)
+            ' No clause (all the item's fields blank) must match no product, not every product.
+            If [Select] = "" Then [Select] = "1=0"
 
 
             Form_Status_Dodaj_Opis_Debug("filtr odszukiwania towarów: " & [Select], False, "", False)

@@ -48,7 +48,7 @@ Partial Public Class Form31
                     Dim ex_czy_dodano_link As Boolean = True
                     Dim ex_plik_dodany_y_n As Boolean = True ' True jeśli plik już został dodany
                     Dim ex2 As Object
-                    Dim Stream1 As System.IO.FileStream
+                    Dim Stream1 As System.IO.FileStream = Nothing
 
 
                     ' Any exception from this lookup counts as no attachment, not only a missing
@@ -178,15 +178,19 @@ Partial Public Class Form31
                             End If
 
 
+                            ' Stream1 names the file to store, the compressed copy or the original
+                            ' (no stream: the original); it is closed so that the file is not held.
+                            Stream1?.Close()
+
                             ' The binary record is created in a separate session from the goods
                             ' record.
                             Dim Session1 As Object = JK_OPT_Login.CreateSession
 
                             Dim DaneBinarne_Z_Plikow_Stream1 As CDNTwrb1.DanaBinarna = Session1.CreateObject("CDN.DaneBinarne").Addnew
-                            DaneBinarne_Z_Plikow_Stream1.DodajPlik2(_sciezka_do_foto & _nazwa_foto, CDNTwrb1.KompresjaPlikuEnum.cKpDomyslnie)
+                            DaneBinarne_Z_Plikow_Stream1.DodajPlik2(If(Stream1?.Name, _sciezka_do_foto & _nazwa_foto), CDNTwrb1.KompresjaPlikuEnum.cKpDomyslnie)
                             DaneBinarne_Z_Plikow_Stream1.MagazynDanych = 1
-                            DaneBinarne_Z_Plikow_Stream1.Nazwa = _nazwa_foto
-                            DaneBinarne_Z_Plikow_Stream1.NazwaPliku = _nazwa_foto
+                            DaneBinarne_Z_Plikow_Stream1.Nazwa = _prefiks_nazwy_foto & _nazwa_foto
+                            DaneBinarne_Z_Plikow_Stream1.NazwaPliku = _prefiks_nazwy_foto & _nazwa_foto
                             DaneBinarne_Z_Plikow_Stream1.Sciezka = _sciezka_do_foto & _nazwa_foto
                             DAB_Rozmiar = DaneBinarne_Z_Plikow_Stream1.Rozmiar
 
@@ -277,7 +281,7 @@ Partial Public Class Form31
 
 
                 Dim DaneBinarne_Z_Plikow_Stream_AT As CDNTwrb1.DanaBinarna
-                Dim Stream1 As System.IO.FileStream
+                Dim Stream1 As System.IO.FileStream = Nothing
 
                 Dim DAB_Rozmiar_Foto As Integer = 0
                 Dim DABID_Foto As Integer = 0
@@ -312,8 +316,8 @@ Partial Public Class Form31
                                             And (_format_pliku_foto = ".JPG" Or _format_pliku_foto = ".PNG" Or _format_pliku_foto = ".BMP") = True Then
                                         'Pomniejszanie pliku zdjęcia o nowe wymiary jeżeli plik spełnia kryteria.
 
-                                        JK_Kompresuj_Zdjecie_Do_Wymiarow(_sciezka_do_foto, _nazwa_foto, _Folder_tymczasowy_foto1, 0, NumericUpDown_Szerokosc, NumericUpDown_Wysokosc, RadioButton_ObaWymiaryDocelowe, NumericUpDown_Postep_Kompresji)
                                         _Bitmapa.Dispose()
+                                        JK_Kompresuj_Zdjecie_Do_Wymiarow(_sciezka_do_foto, _nazwa_foto, _Folder_tymczasowy_foto1, 0, NumericUpDown_Szerokosc, NumericUpDown_Wysokosc, RadioButton_ObaWymiaryDocelowe, NumericUpDown_Postep_Kompresji)
                                         Stream1 = New System.IO.FileStream(_Folder_tymczasowy_foto1 & "_" & _nazwa_foto, System.IO.FileMode.Open)
                                         JK_Redukuj_Pamiec()
                                     Else
@@ -355,14 +359,16 @@ Partial Public Class Form31
 
                         End If
 
-                        ' As in Dodaj_Link_Binarny, the ID is read after the separate session is
-                        ' saved.
+                        ' As in Dodaj_Link_Binarny, Stream1 names the file to store and is closed,
+                        ' and the ID is read after the separate session is saved. The record is
+                        ' named as the check above looks for it.
+                        Stream1?.Close()
                         Dim Session_Foto As Object = JK_OPT_Login.CreateSession
                         DaneBinarne_Z_Plikow_Stream_AT = Session_Foto.CreateObject("CDN.DaneBinarne").Addnew
-                        DaneBinarne_Z_Plikow_Stream_AT.DodajPlik2(_sciezka_do_foto & _nazwa_foto, CDNTwrb1.KompresjaPlikuEnum.cKpDomyslnie)
+                        DaneBinarne_Z_Plikow_Stream_AT.DodajPlik2(If(Stream1?.Name, _sciezka_do_foto & _nazwa_foto), CDNTwrb1.KompresjaPlikuEnum.cKpDomyslnie)
                         DaneBinarne_Z_Plikow_Stream_AT.MagazynDanych = 1
-                        DaneBinarne_Z_Plikow_Stream_AT.Nazwa = _nazwa_foto
-                        DaneBinarne_Z_Plikow_Stream_AT.NazwaPliku = _nazwa_foto
+                        DaneBinarne_Z_Plikow_Stream_AT.Nazwa = _prefiks_nazwy_foto & _nazwa_foto
+                        DaneBinarne_Z_Plikow_Stream_AT.NazwaPliku = _prefiks_nazwy_foto & _nazwa_foto
                         DaneBinarne_Z_Plikow_Stream_AT.Sciezka = _sciezka_do_foto & _nazwa_foto
                         DAB_Rozmiar_Foto = DaneBinarne_Z_Plikow_Stream_AT.Rozmiar
 

@@ -32,7 +32,7 @@ Partial Public Class Form31
 
                 Try
                     Try
-                        Dim Asm As System.IO.FileStream
+                        Dim Asm As System.IO.FileStream = Nothing
 
                         If _czy_to_PDF = False Then
 
@@ -61,11 +61,11 @@ Partial Public Class Form31
                                     (_FotoWejsciowe1.Width > NumericUpDown_Szerokosc Or _FotoWejsciowe1.Height > NumericUpDown_Wysokosc) And RadioButton_JedenWymiar = True) And
                                        (_Rozszerzenie_U = ".JPG" Or _Rozszerzenie_U = ".PNG" Or _Rozszerzenie_U = ".BMP") Then
 
-                                        JK_Kompresuj_Zdjecie_Do_Wymiarow(_sciezka_do_foto, _nazwa_foto, _Folder_tymczasowy_foto1, 0,
-                                                                         NumericUpDown_Szerokosc, NumericUpDown_Wysokosc, CBool(RadioButton_ObaWymiaryDocelowe), NumericUpDown_Postep_Kompresji)
                                         ' Disposing the Bitmap releases its lock on the source
                                         ' file.
                                         _FotoWejsciowe1.Dispose()
+                                        JK_Kompresuj_Zdjecie_Do_Wymiarow(_sciezka_do_foto, _nazwa_foto, _Folder_tymczasowy_foto1, 0,
+                                                                         NumericUpDown_Szerokosc, NumericUpDown_Wysokosc, CBool(RadioButton_ObaWymiaryDocelowe), NumericUpDown_Postep_Kompresji)
                                         ' The compressor's output is read from the temporary
                                         ' folder, with "_" placed before the original name.
                                         Asm = New System.IO.FileStream(_Folder_tymczasowy_foto1 & "_" & _nazwa_foto, System.IO.FileMode.Open) ' Z kompresją teporalną
@@ -113,11 +113,14 @@ Partial Public Class Form31
                         ' **************************************************
                         ' załącznik do Towaru
                         '*************************************************
+                        ' Asm names the file to store, the compressed copy or the original (no
+                        ' stream: the original); it is closed so that the file is not held.
+                        Asm?.Close()
                         Dim CDNBase As Object = JK_OPT_Login.CreateSession
                         Dim DanaBinarna1 As CDNTwrb1.DanaBinarna = CDNBase.CreateObject("CDN.DaneBinarne").Addnew
 
                         'W pliku powinna być ścieżka do pliku z danymi binarnymi
-                        DanaBinarna1.DodajPlik2(_sciezka_do_foto & _nazwa_foto, CDNTwrb1.KompresjaPlikuEnum.KompresjaPliku_Brak)
+                        DanaBinarna1.DodajPlik2(If(Asm?.Name, _sciezka_do_foto & _nazwa_foto), CDNTwrb1.KompresjaPlikuEnum.KompresjaPliku_Brak)
 
                         DanaBinarna1.MagazynDanych = 1 'Optima.Login.MagazynDanychType.MagazynDanych_Optima
                         DanaBinarna1.Nazwa = _nazwa_foto
@@ -181,6 +184,7 @@ Partial Public Class Form31
             Dim Form_Konfiguracja_Komresji_Zdjec1 = New JK_Bibliotekax_4.JK_Form_KomprsjaZdjec
             Form_Konfiguracja_Komresji_Zdjec1.TSSL_Label_Tytul.Text = "Konfiguracja kompresji zdjęć"
             Form_Konfiguracja_Komresji_Zdjec1.ShowDialog(Me)
+            Form_Konfiguracja_Komresji_Zdjec1.Dispose()
             ' Settings are read again so the fields below reflect what was saved in the dialog.
             Odczytaj_Ustawienia_Zdjec()
         Else

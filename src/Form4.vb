@@ -189,13 +189,17 @@ Public Class Form4
             Application.DoEvents()
 
             ' Code page 65001 is UTF-8. The whole file is read once and the same text is given to
-            ' every format test.
+            ' every format test. A file that cannot be read is reported and nothing is tested.
             Dim e_Enkoding As System.Text.Encoding = System.Text.Encoding.GetEncoding(65001)
-            Dim fs As System.IO.StreamReader = New System.IO.StreamReader(OFD.FileName, e_Enkoding)
-
-            Dim Dokument As String = fs.ReadToEnd()
-
-            fs.Close()
+            Dim Dokument As String
+            Try
+                Using fs As System.IO.StreamReader = New System.IO.StreamReader(OFD.FileName, e_Enkoding)
+                    Dokument = fs.ReadToEnd()
+                End Using
+            Catch ex As Exception
+                JK_Bibliotekax_4.JK_Komunikat(JK_Bibliotekax_4.JK_Funkcje_Graficzne._Tlo.SuperAdmin, JK_Bibliotekax_4.JK_Funkcje_Graficzne._Ikona._Blad, "", "Błąd odczytu pliku||" & ex.Message)
+                Exit Sub
+            End Try
 
             ' The form is disabled while DoEvents runs during the test, so the user cannot click
             ' buttons or rows in the middle of it. It is enabled again after the loop.

@@ -1,13 +1,16 @@
 ' Issue: the import into the ERP ("Rozpocznij import", Form31.3/.7/.8) through the ERP stand-in.
 Public Class Testy_Import
 
-    ''' <summary>The ERP with the attributes KOLOR and FOTO (a picture), the photo parameters.</summary>
-    Private Shared Sub Przygotuj(tryb As String)
+    ''' <summary>The ERP with the attributes KOLOR and FOTO (a picture), the photo parameters; gives the pictures' folder.</summary>
+    Private Shared Function Przygotuj(tryb As String) As String
         Wyczysc_Stan()
-        Parametr("Folder tymczasowy pobranych zdjęć z linków", Katalog_Testu())
-        Parametr("Zapisuj dane binarne jako", tryb)
+        Dim folder = Katalog_Testu()
+        Parametr("Folder tymczasowy pobranych zdjęć z linków", folder)
+        ' "Link na dysku" is left to the parameter's default, as on a fresh install.
+        If tryb <> "Link na dysku" Then Parametr("Zapisuj dane binarne jako", tryb)
         SQL("INSERT INTO CDN.DefAtrybuty (DeA_Kod, DeA_Nazwa, DeA_Format, DeA_Typ, DeA_Zalezny) VALUES ('FOTO', 'Zdjęcie', 5, 1, 0), ('KOLOR', 'Kolor', 1, 1, 0); SELECT 1")
-    End Sub
+        Return folder
+    End Function
 
     ''' <summary>Loads the goods of the XML and checks them all.</summary>
     Private Shared Sub Wczytaj_i_zaznacz(f As JK_Import_Towarow.Form31, xml As String)
@@ -53,6 +56,41 @@ Public Class Testy_Import
                    Zaznacz(f, "IMP-1", "IMP-2", "IMP-3")
                    Importuj(f)
                    Assert.Equal(3, CInt(Wartosc("SELECT COUNT(*) FROM CDN.Towary")))
+                   Assert.Equal(1, CInt(Wartosc("SELECT COUNT(*) FROM CDN.DaneBinarneLinki")))
+                        End Sub)
+           End Sub)
+    End Sub
+
+    <Theory>
+    <InlineData("Atrybut")>
+    <InlineData("Link na dysku")>
+    <InlineData("Załącznik w bazie")>
+    Public Sub Pozycja_bledna_po_zdjeciu_zwalnia_plik_zdjecia(tryb As String)
+        UI(Sub()
+               Dim folder = Przygotuj(tryb)
+               Z_Form31(Sub(f)
+                   Wczytaj_i_zaznacz(f, Towar_XML("ZLY-ATR", "Zdjęcie i nieznany atrybut", "<Atrybut Kod=""FOTO"">" & Adres_Zdjecia("FOTO.PNG") & "</Atrybut><Atrybut Kod=""BRAK"">x</Atrybut>"))
+                   Importuj(f)
+                   Assert.Contains(Statusy, Function(s) s.Contains("Błąd zakładania towaru"))
+                   Using New IO.FileStream(IO.Path.Combine(folder, "ZLY-ATR_FOTO.PNG"), IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.None)
+                   End Using
+                        End Sub)
+           End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Przedrostek_nazwy_zdjecia_nie_dubluje_zdjecia_przy_ponownym_imporcie()
+        UI(Sub()
+               Przygotuj("Atrybut")
+               ' Picture settings saved in a PLUS time; on STANDARD only their file name prefix takes effect.
+               JK_Bibliotekax_4.JK_CFG.JK_CFG_Parametr_Zapisz_Wartosc("JK_Form_KomprsjaZdjec_", "1", Firma)
+               JK_Bibliotekax_4.JK_CFG.JK_CFG_Parametr_Zapisz_Wartosc("JK_Form_KomprsjaZdjec_Przedrostek_Nazy_Pliku", "P_", Firma)
+               Z_Form31(Sub(f)
+                   Wczytaj_i_zaznacz(f, Towar_XML("PRZ-1", "Z przedrostkiem", "<Atrybut Kod=""FOTO"">" & Adres_Zdjecia("FOTO.PNG") & "</Atrybut>"))
+                   Importuj(f)
+                   Zaznacz(f, "PRZ-1")
+                   Importuj(f)
+                   Assert.Equal("P_PRZ-1_FOTO.PNG", Wartosc("SELECT DAB_NazwaPliku FROM CDN.DaneBinarne"))
                    Assert.Equal(1, CInt(Wartosc("SELECT COUNT(*) FROM CDN.DaneBinarneLinki")))
                         End Sub)
            End Sub)

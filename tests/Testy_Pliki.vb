@@ -14,20 +14,21 @@ Public Class Testy_Pliki
                    Towar_XML("KOD-1", "Pierwszy", "<StawkaVAT>23</StawkaVAT><Cena>12.50</Cena>") &
                    Towar_XML("", "Drugi", "<EAN>5900000000017</EAN><StawkaVAT>zw</StawkaVAT>") &
                    Towar_XML("", "Trzeci", "<NrKatalogowy>NK-3</NrKatalogowy><Atrybut Kod=""KOLOR"">czerwony</Atrybut>") &
-                   Towar_XML("NOWY-4", "Czwarty", "<JM>szt</JM><StawkaVAT>np</StawkaVAT>") & "</Towary>"
+                   Towar_XML("NOWY-4", "Czwarty", "<JM>szt</JM><StawkaVAT>np</StawkaVAT>") &
+                   Towar_XML("", "", "<Opis>bez pól do szukania</Opis>") & "</Towary>"
                Z_Form31(Sub(f)
                    Wczytaj(f, "PROCERA_XML", Plik("towary.xml", xml))
                    Assert.Empty(Komunikaty)
                    Dim t = Towary()
-                   Assert.Equal(4, t.Length)
-                   Assert.Equal(4, Kontrolka(Of DataGridView)(f, "DGV_Towary").Rows.Count)
-                   Assert.Equal({id1, id2, id3, 0}, t.Select(Function(w) w.TowarID).ToArray)
-                   Assert.Equal({"kg", "op", "m", "szt"}, t.Select(Function(w) w.JM).ToArray)
+                   Assert.Equal(5, t.Length)
+                   Assert.Equal(5, Kontrolka(Of DataGridView)(f, "DGV_Towary").Rows.Count)
+                   Assert.Equal({id1, id2, id3, 0, 0}, t.Select(Function(w) w.TowarID).ToArray)
+                   Assert.Equal({"kg", "op", "m", "szt", Nothing}, t.Select(Function(w) w.JM).ToArray)
                    Assert.Equal(12.5D, t(0).Cena)
                    Assert.Equal(JK_Bibliotekax_4.JK_Struktury.StawkaVAT_Flaga_Enum.ZW, t(1).StawkaVAT_FLAGA)
                    Assert.Equal(JK_Bibliotekax_4.JK_Struktury.StawkaVAT_Flaga_Enum.NP, t(3).StawkaVAT_FLAGA)
                    Assert.Equal("czerwony", t(2).Atrybuty.Single(Function(a) a.Kod = "KOLOR").Wartosc)
-                   Assert.Equal(4, t.Select(Function(w) w.GUID).Distinct.Count)
+                   Assert.Equal(5, t.Select(Function(w) w.GUID).Distinct.Count)
                         End Sub)
            End Sub)
     End Sub

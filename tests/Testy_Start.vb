@@ -6,7 +6,7 @@ Public Class Testy_Start
         UI(Sub()
                Wyczysc_Stan()
                SQL("INSERT INTO CDN.Kontrahenci (Knt_Kod, Knt_Nazwa1, Knt_Nip, Knt_Nieaktywny) VALUES ('DOST1', 'Dostawca Pierwszy', '1234567890', 0), ('STARY', 'Nieaktywny', '', 1); SELECT 1")
-               SQL("INSERT INTO CDN.TwrGrupy (TwG_GIDTyp, TwG_GIDNumer, TwG_GrOTyp, TwG_GrONumer, TwG_Kod, TwG_Nazwa) VALUES (-16, 5, -16, 0, 'NARZ', 'Narzędzia'); SELECT 1")
+               SQL("INSERT INTO CDN.TwrGrupy (TwG_GIDTyp, TwG_GIDNumer, TwG_GrOTyp, TwG_GrONumer, TwG_Kod, TwG_Nazwa) VALUES (-16, 5, -16, 0, 'NARZ', 'Narzędzia'), (-16, 6, -16, 5, 'AAA', 'Wiertła'); SELECT 1")
                Z_Form31(Sub(f)
                    Assert.Equal("Edycja pozycji dokumentu", f.Text)
                    Assert.Equal("Firma Demo", f.TSCB_Wielofirmowosc.Text)
@@ -20,6 +20,8 @@ Public Class Testy_Start
                    Assert.Equal("szt", CType(jm.DataSource, DataTable).Rows(0)("Gru_Nazwa"))
                    Dim grupy = Kontrolka(Of TreeView)(f, "TreeView_Grupy")
                    Assert.Equal("[NARZ] Narzędzia", grupy.Nodes("0").Nodes("5").Text)
+                   ' A subgroup whose name sorts before its group's name.
+                   Assert.Equal("[AAA] Wiertła", grupy.Nodes("0").Nodes("5").Nodes("6").Text)
                    Dim typy = Kontrolka(Of ComboBox)(f, "ComboBox_Towar_Uslug")
                    Assert.Equal(4, typy.Items.Count)
                         End Sub)
