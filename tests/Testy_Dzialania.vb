@@ -1,5 +1,5 @@
-' Issue: the main window's own jobs — actions on checked goods, remembered options, the filter of
-' goods in the ERP, companies, picture compression — and the rules mended there.
+' The main window's own jobs — actions on checked goods, remembered options, the filter of
+' goods in the ERP, companies, picture compression — and the rules they rest on.
 Public Class Testy_Dzialania
 
     Private Shared Function Trzy_Towary() As String

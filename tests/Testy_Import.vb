@@ -1,4 +1,5 @@
-' Issue: the import into the ERP ("Rozpocznij import", Form31.3/.7/.8) through the ERP stand-in.
+' The import into the ERP ("Rozpocznij import": Form31.Import, .Zdjecia, .Zalacznik_w_Bazie) through
+' the ERP stand-in.
 Public Class Testy_Import
 
     ''' <summary>The ERP with the attributes KOLOR and FOTO (a picture), the photo parameters; gives the pictures' folder.</summary>

@@ -1,4 +1,4 @@
-' Issue: load goods from files (PROCERA_XML, Silva_XLS, Fensavan_XLS) and Form4's list of formats and file test.
+' Loading goods from files (PROCERA_XML, Silva_XLS, Fensavan_XLS) and Form4's list of formats and file test.
 Public Class Testy_Pliki
 
     <Fact>

@@ -1,4 +1,4 @@
-' Issue: build, start — the main window as the program starts it, with its lists from the ERP.
+' Start: the main window as the program starts it, with its lists from the ERP.
 Public Class Testy_Start
 
     <Fact>
