@@ -15,15 +15,15 @@ Partial Public Class Form31
         Application.DoEvents()
 
 
-        Dim Pola_Do_Oszukania(-1) As String
+        Dim Pola_Do_Odszukania(-1) As String
 
         Dim Select_CDN_Twr As String = " (CDN.TwrGrupy.TwG_GIDTyp = - 16) "
 
         ' Entries are separated by ";" and compared after removing spaces and upper-casing, so
         ' "twr_kod = KodTowaru" selects the same case as "Twr_Kod=KodTowaru". Unrecognised or
         ' empty entries fall to Case Else.
-        Dim Pola_Do_Oszukania_Tekst As String = JK_Rejestry.Rejestr_Odczytaj("Pola do oszukania towaru w Optimie", False).ToString.Trim
-        Pola_Do_Oszukania = Pola_Do_Oszukania_Tekst.Split(New Char() {";"c})
+        Dim Pola_Do_Odszukania_Tekst As String = JK_Rejestry.Rejestr_Odczytaj("Pola do oszukania towaru w Optimie", False).ToString.Trim
+        Pola_Do_Odszukania = Pola_Do_Odszukania_Tekst.Split(New Char() {";"c})
 
 
         'Twr_EAN=EAN, Twr_NumerKat=KodDostawcy,
@@ -34,11 +34,11 @@ Partial Public Class Form31
 
         'Twr_EAN=EAN, Twr_NumerKat=KodDostawcy,
 
-        Dim pTowary As DataTable
+        Dim Towary_Optimy As DataTable
         ' The outer joins give one row per EAN of a product, so one catalogue product can match
         ' several times and appear more than once in the duplicate warning. The unit conversion
         ' factors are forced to 1 when the EAN's unit equals the base unit.
-        pTowary = Module_JK_Tabele.Tabela_Select("Twr_TwrID, Twr_Flaga, Twr_Stawka, Twr_Nazwa, Twr_KodDostawcy, Twr_NumerKat, Twr_Kod, Twr_TwGGIDNumer, '[' + CDN.TwrGrupy.TwG_Kod + '] ' + CDN.TwrGrupy.TwG_Nazwa as nazwa, " & _
+        Towary_Optimy = Module_JK_Tabele.Tabela_Select("Twr_TwrID, Twr_Flaga, Twr_Stawka, Twr_Nazwa, Twr_KodDostawcy, Twr_NumerKat, Twr_Kod, Twr_TwGGIDNumer, '[' + CDN.TwrGrupy.TwG_Kod + '] ' + CDN.TwrGrupy.TwG_Nazwa as nazwa, " & _
                                           "Twr_EAN, Twr_JM, TwE_EAN, TwE_JM, " + _
                                            "case when Twr_JM = Twe_JM then 1 else CDN.TwrJMZ.TwJZ_JMPrzelicznikL end as TwJZ_JMPrzelicznikL, " + _
                                            "case when Twr_JM = Twe_JM then 1 else CDN.TwrJMZ.TwJZ_JMPrzelicznikM end as TwJZ_JMPrzelicznikM  ", _
@@ -49,7 +49,7 @@ Partial Public Class Form31
                                         Select_CDN_Twr, "", False, 0)
 
 
-        Dim pTowary_View As New DataView(pTowary)
+        Dim Towary_Optimy_View As New DataView(Towary_Optimy)
 
         For f As Integer = 0 To _pTowary.Towary.Length - 1
 
@@ -61,9 +61,9 @@ Partial Public Class Form31
             ' Reset for each item so clauses from the previous item are not carried over.
             [Select] = ""
             Pola_Info = ""
-            For j As Integer = 0 To Pola_Do_Oszukania.Length - 1
+            For j As Integer = 0 To Pola_Do_Odszukania.Length - 1
 
-                Dim pom As String = Pola_Do_Oszukania(j)
+                Dim pom As String = Pola_Do_Odszukania(j)
 
                 Select Case pom.Replace(" ", "").Trim.ToUpper
                     Case "Twr_Kod=KodTowaru".ToUpper
@@ -189,19 +189,19 @@ Partial Public Class Form31
 
 
             ' Filtering runs on the table already in memory; no query is sent per item.
-            pTowary_View.RowFilter = [Select]
+            Towary_Optimy_View.RowFilter = [Select]
 
-            If pTowary_View.Count = 0 Then
+            If Towary_Optimy_View.Count = 0 Then
 
             Else
 
                 ' With several matches the user is warned, and the first row in the view's order
                 ' is still used.
-                If pTowary_View.Count > 1 Then
+                If Towary_Optimy_View.Count > 1 Then
 
                     Towary_Takie_Same = ""
 
-                    For Each TwV As DataRowView In pTowary_View
+                    For Each TwV As DataRowView In Towary_Optimy_View
                         Towary_Takie_Same &= TwV("Twr_Kod") & ", "
                     Next
 
@@ -215,19 +215,19 @@ Partial Public Class Form31
                                 -1, "", _Button_Ikona.Blank, Nothing)
 
                     JK_Module_Towary.___Towar_Class = _pTowary.Towary(f)
-                    JK_Module_Towary.___Towar_Class.TowarID = CType(pTowary_View(0)("Twr_TwrID") & "", Integer)
+                    JK_Module_Towary.___Towar_Class.TowarID = CType(Towary_Optimy_View(0)("Twr_TwrID") & "", Integer)
                     _pTowary.Towary(f) = JK_Module_Towary.___Towar_Class
 
                 Else
 
                     JK_Module_Towary.___Towar_Class = _pTowary.Towary(f)
-                    JK_Module_Towary.___Towar_Class.TowarID = CType(pTowary_View(0)("Twr_TwrID") & "", Integer)
+                    JK_Module_Towary.___Towar_Class.TowarID = CType(Towary_Optimy_View(0)("Twr_TwrID") & "", Integer)
                     _pTowary.Towary(f) = JK_Module_Towary.___Towar_Class
 
                 End If
 
                 ' The base unit of the product is used, not the unit of the matched EAN.
-                _pTowary.Towary(f).JM = CType(pTowary_View(0)("Twr_JM") & "", String)
+                _pTowary.Towary(f).JM = Towary_Optimy_View(0)("Twr_JM") & ""
 
             End If
 

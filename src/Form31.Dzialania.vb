@@ -14,12 +14,9 @@ Partial Public Class Form31
         ' error.
         Module_Form_Status.Form_Status_Status_Blad = False
 
-        Dim x_ID As Integer
-
-        Dim x_Lista As Dictionary(Of Integer, JKDGV_Class.JK_Dictionary_DataGridViewRow.DataGridViewRow_DataRow_Class) = x.GetChecked_Dictionary
+        Dim x_Lista As Dictionary(Of Integer, JKDGV_Class.JK_Dictionary_DataGridViewRow.DataGridViewRow_DataRow_Class) = JKDGV_Towary.GetChecked_Dictionary
         For Each Element_Zaznaczony As KeyValuePair(Of Integer, JKDGV_Class.JK_Dictionary_DataGridViewRow.DataGridViewRow_DataRow_Class) In x_Lista
 
-            x_ID = Element_Zaznaczony.Key
             ___Towar_Class = ___Towary_Class.OddajTowar_GUID(Element_Zaznaczony.Value.Column_Guid_Value)
 
             ' A failure affects only this item: it is reported and the loop goes on with the next
@@ -30,7 +27,7 @@ Partial Public Class Form31
                 If Generuj_EAN.Checked Then ___Towar_Class.EAN = GenerujEAN(___Towary_Class)
 
                 If Kopiuj_EAN_Kod.Checked Then
-                    If CStr(___Towar_Class.EAN & "") <> "" Then ___Towar_Class.KodTowaru = ___Towar_Class.EAN
+                    If (___Towar_Class.EAN & "") <> "" Then ___Towar_Class.KodTowaru = ___Towar_Class.EAN
                 End If
 
                 ' Name and description are always taken from the grid row, so edits made in the
@@ -62,11 +59,11 @@ Partial Public Class Form31
                 ' These copies run after the EAN may have replaced the product code. Where both
                 ' options are on, the EAN copies on the next lines overwrite the supplier code and
                 ' the catalogue number.
-                If Kopiuj_Kod_KDostawcy.Checked Then If CStr(___Towar_Class.KodTowaru & "") <> "" Then ___Towar_Class.KodDostawcy = ___Towar_Class.KodTowaru
-                If Kopiuj_Kod_NrKatalogowy.Checked Then If CStr(___Towar_Class.KodTowaru & "") <> "" Then ___Towar_Class.NrKatalogowy = ___Towar_Class.KodTowaru
+                If Kopiuj_Kod_KDostawcy.Checked Then If (___Towar_Class.KodTowaru & "") <> "" Then ___Towar_Class.KodDostawcy = ___Towar_Class.KodTowaru
+                If Kopiuj_Kod_NrKatalogowy.Checked Then If (___Towar_Class.KodTowaru & "") <> "" Then ___Towar_Class.NrKatalogowy = ___Towar_Class.KodTowaru
 
-                If Kopiuj_EAN_KDostawcy.Checked Then If CStr(___Towar_Class.EAN & "") <> "" Then ___Towar_Class.KodDostawcy = ___Towar_Class.EAN
-                If Kopiuj_EAN_NrKatalogowy.Checked Then If CStr(___Towar_Class.EAN & "") <> "" Then ___Towar_Class.NrKatalogowy = ___Towar_Class.EAN
+                If Kopiuj_EAN_KDostawcy.Checked Then If (___Towar_Class.EAN & "") <> "" Then ___Towar_Class.KodDostawcy = ___Towar_Class.EAN
+                If Kopiuj_EAN_NrKatalogowy.Checked Then If (___Towar_Class.EAN & "") <> "" Then ___Towar_Class.NrKatalogowy = ___Towar_Class.EAN
 
                 If FormatCalkowity.Checked Then
                     ___Towar_Class.FormatCalkowity = _Tak_Nie.Tak
@@ -144,13 +141,13 @@ Partial Public Class Form31
         Next
 
         ' The grid is refreshed once, after all selected items have been updated.
-        If IsNothing(x) = False Then x.Odswiez_DGV(___Towary_Class.Towary, False)
+        If IsNothing(JKDGV_Towary) = False Then JKDGV_Towary.Odswiez_DGV(___Towary_Class.Towary, False)
 
 
         If Form_Status_Status_Blad = False Then Form_Status_Zamknij_Okno()
     End Sub
 
-    Private Sub JK_CheckBox16_Checked_Event(e As System.EventArgs) Handles TowraUsluga.Checked_Event
+    Private Sub TowraUsluga_Checked_Event(e As System.EventArgs) Handles TowraUsluga.Checked_Event
         ' The state of this checkbox is saved whenever it changes.
         Dzialania_Zapisz(TowraUsluga)
     End Sub
@@ -209,14 +206,11 @@ Partial Public Class Form31
         Button_Zapisz.Text = "Rozpocznij import"
         Button_Zapisz.Enabled = False
 
-        ' Code page 65001 is UTF-8.
-        Dim tempEncoding2 As System.Text.Encoding = System.Text.Encoding.GetEncoding(65001)
-
         Dim _file_przeglad_filtr As String = "Plik XML|*.xml"
         Dim _file_przeglad_filtr_2 As String = "*.xml"
 
-        ' Nothing assigned to a Boolean gives False, so XML is the default.
-        Dim _czy_excel As Boolean = Nothing
+        ' XML is the default.
+        Dim _czy_excel As Boolean = False
 
         Select Case Me.ComboBox_TypPliku.Text
             Case "Silva_XLS"
@@ -251,14 +245,11 @@ Partial Public Class Form31
                         Case "Silva_XLS"
                             Silva_XLS("", False)
                         Case Else
-                            Select Case Me.ComboBox_TypPliku.Text
-                                Case Else
-                                    oo()
-                            End Select
+                            oo()
                     End Select
                 Else
 
-                    Using sr2 As New System.IO.StreamReader(pOpenFileDialog.FileName, tempEncoding2)
+                    Using sr2 As New System.IO.StreamReader(pOpenFileDialog.FileName, System.Text.Encoding.UTF8)
                         ttext = sr2.ReadToEnd()
                     End Using
                     ' Every "&amp;" is replaced by a space before the text is parsed.
@@ -268,10 +259,7 @@ Partial Public Class Form31
                         Case "PROCERA_XML"
                             Call PROCERA_XML(ttext, False)
                         Case Else
-                            Select Case Me.ComboBox_TypPliku.Text
-                                Case Else
-                                    oo()
-                            End Select
+                            oo()
                     End Select
                 End If
 

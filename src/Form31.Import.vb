@@ -52,14 +52,13 @@ Partial Public Class Form31
                 ' Only the exact value "Tak" turns on the purchase price update.
                 Dim wCzyAktulaizowacCeneZakupu As Boolean = Rejestr_Odczytaj("Czy aktualizować cenę zakupu", False).ToString.Trim = "Tak"
 
-                Dim wCheckedWiersze As Dictionary(Of Integer, JKDGV_Class.JK_Dictionary_DataGridViewRow.DataGridViewRow_DataRow_Class) = x.GetChecked_Dictionary
+                Dim wCheckedWiersze As Dictionary(Of Integer, JKDGV_Class.JK_Dictionary_DataGridViewRow.DataGridViewRow_DataRow_Class) = JKDGV_Towary.GetChecked_Dictionary
                 Dim wIle_Dopisano As Integer = 0
                 For Each wPair In wCheckedWiersze
                     ' The limit is checked before each item, so the loop stops at the first item
                     ' over the limit.
                     If JK_Komunikacja._Czy_Wersja_Ograniczona_Przekroczona(True) = True Then Exit For
 
-                    Dim wID_Towaru = wPair.Key
                     ___Towar_Class = ___Towary_Class.OddajTowar_GUID(wPair.Value.Column_Guid_Value)
 
                     Try
@@ -158,15 +157,15 @@ Partial Public Class Form31
                                 Form_Status_Dodaj_Opis("#SDodaję atrybut: " & ___Towar_Class.Atrybuty(wIndex).Kod & " : " & ___Towar_Class.Atrybuty(wIndex).Wartosc, False, "", False, False)
                                 wATR = mTowar.Atrybuty.AddNew
                                 wATR.DeAID = DefAtrybut.ID
-                                wATR.Wartosc = CStr(___Towar_Class.Atrybuty(wIndex).Wartosc)
+                                wATR.Wartosc = ___Towar_Class.Atrybuty(wIndex).Wartosc
                             Else
                                 '===========================================================
                                 'Atrybut binarny
                                 '===========================================================
-                                Dim FileExten() As String
+                                Dim Czesci_Linku() As String
                                 ' Only these three values do anything. For any other value the
                                 ' file is still downloaded but not stored.
-                                Select Case czy_jako_Atr
+                                Select Case Zapisuj_Dane_Binarne_Jako
                                     Case "Atrybut"
                                         Form_Status_Dodaj_Opis("#SDodaję atrybut: " & ___Towar_Class.Atrybuty(wIndex).Kod, False, "", False, False)
                                     Case "Link na dysku"
@@ -176,18 +175,17 @@ Partial Public Class Form31
                                 End Select
 
 
-                                FileExten = ___Towar_Class.Atrybuty(wIndex).Wartosc.Split("/")
-                                Dim _Rozszerzenie_Pliku As String = FileExten(FileExten.Length - 1).Trim.ToUpper
+                                Czesci_Linku = ___Towar_Class.Atrybuty(wIndex).Wartosc.Split("/")
+                                Dim _Nazwa_Pliku_Z_Linku As String = Czesci_Linku(Czesci_Linku.Length - 1).Trim.ToUpper
 
                                 '++++++++++++++++++++++++++++++++++++++++++++++
                                 '++++++++++++++++++++++++++++++++++++++++++++++
                                 System.Net.ServicePointManager.Expect100Continue = True
-                                ' 3072 is the value of SecurityProtocolType.Tls12, which .NET 4.0
-                                ' has no named member for. This setting replaces the protocol list
-                                ' for every later request in the process.
-                                System.Net.ServicePointManager.SecurityProtocol = CType(3072, System.Net.SecurityProtocolType)
+                                ' This setting replaces the protocol list for every later request
+                                ' in the process.
+                                System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls12
                                 'Pobieram załącznik
-                                Dim wNazwaPliku As String = ___Towar_Class.KodTowaru & "_" & FileExten(FileExten.Length - 1)
+                                Dim wNazwaPliku As String = ___Towar_Class.KodTowaru & "_" & Czesci_Linku(Czesci_Linku.Length - 1)
                                 ' A URL ending in a query such as "?id=5" fails here because of
                                 ' the "?". The throw skips this item and the loop goes on.
                                 If Czy_Poprawna_Nazwa_Pliku(wNazwaPliku) = False Then
@@ -201,22 +199,22 @@ Partial Public Class Form31
                                 '++++++++++++++++++++++++++++++++++++++++++++++
                                 '++++++++++++++++++++++++++++++++++++++++++++++
 
-                                Select Case czy_jako_Atr
+                                Select Case Zapisuj_Dane_Binarne_Jako
                                     Case "Atrybut"
                                         ' This reuses the attribute row found at the start.
                                         _ATR_Zdjecie = JK_OPT_Sesja.CreateObject("CDN.DefAtrybuty", "DeA_Typ = 1 and DeA_DeaID = " & wTabela.Rows(0).Item("DeA_DeAId") & " ")
 
-                                        Dodaj_Atrybut_Binarny(mTowar, _sciezka_do_foto, TextBox_Przedrostek_Nazy_Pliku, ___Towar_Class.KodTowaru & "_" & _Rozszerzenie_Pliku, _czy_to_PDF)
+                                        Dodaj_Atrybut_Binarny(mTowar, _sciezka_do_foto, Przedrostek_Nazwy_Pliku, ___Towar_Class.KodTowaru & "_" & _Nazwa_Pliku_Z_Linku, _czy_to_PDF)
 
                                     Case "Link na dysku"
                                         Dim _Obslugiwane_Rozszerzenia As String = ""
                                         Dim _Sciezka_Roboczy_Plik_ZIP As String = ""
                                         Dim wCzySciezkaWzgledna As Integer = 0
                                         Dim wOpis_Zalacznika As String = ""
-                                        Dodaj_Link_Binarny(mTowar, _sciezka_do_foto, TextBox_Przedrostek_Nazy_Pliku, ___Towar_Class.KodTowaru & "_" & _Rozszerzenie_Pliku.Trim, _Obslugiwane_Rozszerzenia, _Sciezka_Roboczy_Plik_ZIP, wCzySciezkaWzgledna, wOpis_Zalacznika, _czy_to_PDF)
+                                        Dodaj_Link_Binarny(mTowar, _sciezka_do_foto, Przedrostek_Nazwy_Pliku, ___Towar_Class.KodTowaru & "_" & _Nazwa_Pliku_Z_Linku.Trim, _Obslugiwane_Rozszerzenia, _Sciezka_Roboczy_Plik_ZIP, wCzySciezkaWzgledna, wOpis_Zalacznika, _czy_to_PDF)
 
                                     Case "Załącznik w bazie"
-                                        Dodaj_Zalacznik_Binarny(mTowar, _sciezka_do_foto, TextBox_Przedrostek_Nazy_Pliku, ___Towar_Class.KodTowaru & "_" & _Rozszerzenie_Pliku, _czy_to_PDF)
+                                        Dodaj_Zalacznik_Binarny(mTowar, _sciezka_do_foto, Przedrostek_Nazwy_Pliku, ___Towar_Class.KodTowaru & "_" & _Nazwa_Pliku_Z_Linku, _czy_to_PDF)
 
                                 End Select
 
@@ -251,10 +249,10 @@ Partial Public Class Form31
                     ' The licence counter is written once, with the total of items actually saved.
                     JK_Komunikacja_Zapisz_Zmiany_Licencja_Ile_Pozycji_DEMO(1, wIle_Dopisano)
                 End If
-                If IsNothing(x) = False Then
+                If IsNothing(JKDGV_Towary) = False Then
                     ' The grid gets the items with their new IDs, so saving the same rows again
                     ' updates them instead of adding duplicates.
-                    x.Odswiez_DGV(___Towary_Class.Towary, False)
+                    JKDGV_Towary.Odswiez_DGV(___Towary_Class.Towary, False)
                 End If
             End If
             If wCzyZatwierdzono = True Then

@@ -21,20 +21,20 @@ Partial Public Class Form31 : Inherits JK_Bibliotekax_4.Form_Pusta
         Dim nn As Integer
         Dim t As Integer
         'Zmienne lokalne
-        Dim switch As Integer = 0
+        Dim suma As Integer = 0
         ' The first 12 characters must all be digits. Mid past the end returns "", and CInt of ""
         ' or of a non-digit throws. Characters after the 12th are not summed but are still
         ' returned.
         For i As Integer = 12 To 1 Step -1
             t = CInt(Mid(_12_cyfr_EAN, i, 1))
             If (i And 1) = 1 Then
-                switch = switch + t
+                suma = suma + t
             Else
-                switch = switch + (t * 3)
+                suma = suma + (t * 3)
             End If
         Next
         'Wylicza cyfrę kontrolną
-        nn = switch Mod 10
+        nn = suma Mod 10
         ' When the remainder is 0 the check digit is 0, not 10, so the result stays 13 digits.
         Return _12_cyfr_EAN + If(nn = 0, 0, (10 - nn)).ToString
     End Function
@@ -66,43 +66,43 @@ Partial Public Class Form31 : Inherits JK_Bibliotekax_4.Form_Pusta
         Call Dzialania_Opcje_Zapisz(ComboBox_KNT_Dostawca)
     End Sub
 
-    Private Sub JK_CheckBox15_Load(e As EventArgs) Handles Kopiuj_Kod_KDostawcy.Checked_Event
+    Private Sub Kopiuj_Kod_KDostawcy_Checked_Event(e As EventArgs) Handles Kopiuj_Kod_KDostawcy.Checked_Event
         Call Dzialania_Zapisz(Kopiuj_Kod_KDostawcy)
     End Sub
 
-    Private Sub JK_CheckBox1_Load(e As EventArgs) Handles Kopiuj_Kod_NrKatalogowy.Checked_Event
+    Private Sub Kopiuj_Kod_NrKatalogowy_Checked_Event(e As EventArgs) Handles Kopiuj_Kod_NrKatalogowy.Checked_Event
         Call Dzialania_Zapisz(Kopiuj_Kod_NrKatalogowy)
     End Sub
 
-    Private Sub JK_CheckBox5_Load(e As System.EventArgs) Handles Generuj_EAN.Checked_Event
+    Private Sub Generuj_EAN_Checked_Event(e As System.EventArgs) Handles Generuj_EAN.Checked_Event
         Call Dzialania_Zapisz(Generuj_EAN)
     End Sub
 
 
-    Private Sub JK_CheckBox2_Load(e As System.EventArgs) Handles Kopiuj_EAN_Kod.Checked_Event
+    Private Sub Kopiuj_EAN_Kod_Checked_Event(e As System.EventArgs) Handles Kopiuj_EAN_Kod.Checked_Event
         Call Dzialania_Zapisz(Kopiuj_EAN_Kod)
     End Sub
 
-    Private Sub JK_CheckBox3_Load(e As System.EventArgs) Handles Kopiuj_EAN_KDostawcy.Checked_Event
+    Private Sub Kopiuj_EAN_KDostawcy_Checked_Event(e As System.EventArgs) Handles Kopiuj_EAN_KDostawcy.Checked_Event
         Call Dzialania_Zapisz(Kopiuj_EAN_KDostawcy)
     End Sub
 
-    Private Sub JK_CheckBox4_Load(e As System.EventArgs) Handles Kopiuj_EAN_NrKatalogowy.Checked_Event
+    Private Sub Kopiuj_EAN_NrKatalogowy_Checked_Event(e As System.EventArgs) Handles Kopiuj_EAN_NrKatalogowy.Checked_Event
         Call Dzialania_Zapisz(Kopiuj_EAN_NrKatalogowy)
     End Sub
 
-    Private Sub JK_CheckBox6_Load(e As System.EventArgs) Handles FormatCalkowity.Checked_Event
+    Private Sub FormatCalkowity_Checked_Event(e As System.EventArgs) Handles FormatCalkowity.Checked_Event
         Call Dzialania_Zapisz(FormatCalkowity)
     End Sub
 
-    Private Sub JK_CheckBox7_Load(e As System.EventArgs) Handles UstawMPP.Checked_Event
+    Private Sub UstawMPP_Checked_Event(e As System.EventArgs) Handles UstawMPP.Checked_Event
         Call Dzialania_Zapisz(UstawMPP)
     End Sub
 
-    Private Sub JK_CheckBox14_Load(e As System.EventArgs) Handles PrzeliczCene.Checked_Event
+    Private Sub PrzeliczCene_Checked_Event(e As System.EventArgs) Handles PrzeliczCene.Checked_Event
         Call Dzialania_Zapisz(PrzeliczCene)
     End Sub
-    Private Sub JK_CheckBox10_Load(e As System.EventArgs) Handles Ustaw_GrTow.Checked_Event
+    Private Sub Ustaw_GrTow_Checked_Event(e As System.EventArgs) Handles Ustaw_GrTow.Checked_Event
         Call Dzialania_Zapisz(Ustaw_GrTow)
     End Sub
 
@@ -133,10 +133,6 @@ Partial Public Class Form31 : Inherits JK_Bibliotekax_4.Form_Pusta
         Dim Tmp_ID As String()
         Dim w0 As Boolean
         Dim i As Integer
-        Dim ComboBox_1 As ComboBox
-        Dim TreeView_1 As TreeView
-        Dim ComboBox_2 As ComboBox
-        Dim TreeView_2 As TreeView
 
         ' This is a separate key ending in "_Opcje". Its entries have the form "Name#value",
         ' joined by "^". A ComboBox stores its SelectedIndex and a TreeView stores the Name of its
@@ -153,14 +149,12 @@ Partial Public Class Form31 : Inherits JK_Bibliotekax_4.Form_Pusta
                 Tmp_ID = WZ_TMP_CLASS(i).ToString().Split("#")
                 If Tmp_ID(0) = _Control.Name Then
                     If TypeOf _Control Is ComboBox Then
-                        ComboBox_1 = CType(_Control, ComboBox)
-                        Tmp_ID(1) = ComboBox_1.SelectedIndex
+                        Tmp_ID(1) = CType(_Control, ComboBox).SelectedIndex
                         w0 = True
                     ElseIf TypeOf _Control Is TreeView Then
-                        TreeView_1 = CType(_Control, TreeView)
                         ' SelectedNode must not be Nothing here. The caller is AfterSelect, so a
                         ' node is selected.
-                        Tmp_ID(1) = TreeView_1.SelectedNode.Name
+                        Tmp_ID(1) = CType(_Control, TreeView).SelectedNode.Name
                         w0 = True
                     Else
                         Call JK_Bibliotekax_4.Module_JK_Funkcje.oo()
@@ -174,11 +168,9 @@ Partial Public Class Form31 : Inherits JK_Bibliotekax_4.Form_Pusta
         ' No existing entry matched this control, so a new "Name#value" pair is appended.
         If w0 = False Then
             If TypeOf _Control Is ComboBox Then
-                ComboBox_2 = CType(_Control, ComboBox)
-                Tmp_ID = {_Control.Name, ComboBox_2.SelectedIndex}
+                Tmp_ID = {_Control.Name, CType(_Control, ComboBox).SelectedIndex}
             ElseIf TypeOf _Control Is TreeView Then
-                TreeView_2 = CType(_Control, TreeView)
-                Tmp_ID = {_Control.Name, TreeView_2.SelectedNode.Name}
+                Tmp_ID = {_Control.Name, CType(_Control, TreeView).SelectedNode.Name}
             Else
                 Call JK_Bibliotekax_4.Module_JK_Funkcje.oo()
             End If
@@ -196,19 +188,19 @@ Partial Public Class Form31 : Inherits JK_Bibliotekax_4.Form_Pusta
 
     End Sub
 
-    Private Sub JK_CheckBox8_Load(e As System.EventArgs) Handles UstawDostawce.Checked_Event
+    Private Sub UstawDostawce_Checked_Event(e As System.EventArgs) Handles UstawDostawce.Checked_Event
         Call Dzialania_Zapisz(UstawDostawce)
     End Sub
 
-    Private Sub JK_CheckBox9_Load(e As System.EventArgs) Handles UstawGTU.Checked_Event
+    Private Sub UstawGTU_Checked_Event(e As System.EventArgs) Handles UstawGTU.Checked_Event
         Call Dzialania_Zapisz(UstawGTU)
     End Sub
 
-    Private Sub JK_CheckBox12_Load(e As System.EventArgs) Handles UstawJM.Checked_Event
+    Private Sub UstawJM_Checked_Event(e As System.EventArgs) Handles UstawJM.Checked_Event
         Call Dzialania_Zapisz(UstawJM)
     End Sub
 
-    Private Sub JK_CheckBox11_Load(e As System.EventArgs) Handles UstawVAT.Checked_Event
+    Private Sub UstawVAT_Checked_Event(e As System.EventArgs) Handles UstawVAT.Checked_Event
         Call Dzialania_Zapisz(UstawVAT)
     End Sub
 
@@ -237,7 +229,7 @@ Partial Public Class Form31 : Inherits JK_Bibliotekax_4.Form_Pusta
         ___Towary_Class = Nothing
         Call Wczytaj_PLIK()
         Call JK_Bibliotekax_4.JK_Reduktor_Pamieci.JK_Redukuj_Pamiec()
-        If Not IsNothing(x) Then x.Odswiez_DGV(___Towary_Class.Towary, False)
+        If Not IsNothing(JKDGV_Towary) Then JKDGV_Towary.Odswiez_DGV(___Towary_Class.Towary, False)
     End Sub
 
 
@@ -249,7 +241,6 @@ Partial Public Class Form31 : Inherits JK_Bibliotekax_4.Form_Pusta
         Dim Parametr As String
 
         Button_Zapisz.Text = "Rozpocznij import"
-        Button_Zapisz.Enabled = False
         Button_Zapisz.Enabled = False
 
         ' Saved options are restored only on a user change, not while the form is loading.
@@ -280,13 +271,13 @@ Partial Public Class Form31 : Inherits JK_Bibliotekax_4.Form_Pusta
             ' Only a stored "1" means true. A missing value defaults to "0".
             Pomijaj_juz_istniejace_Optima = CBool(IIf(JK_Bibliotekax_4.JK_CFG.JK_CFG_Parametr_Odczytaj_Wartosci(TSCB_Wielofirmowosc.SelectedItem.value, JK_Bibliotekax_4.JK_Struktury.MyApp_CFG_Parametry_Class.MyApp_CFG_Parametry_Enum_Typ.Element_systemowy, "Pomijaj istniejące w Optimie_" & ComboBox_TypPliku.SelectedIndex, JK_Bibliotekax_4.JK_CFG.JK_CFG_Parametr_Odczytaj_Wartosci_ParametrTyp_Enum.Pojedynczy, "My.Application.Info.AssemblyName", "My.User.Name", "My.Computer.Name", "Podstawowy", "0")(0)(1) = "1", True, False))
             JK_CheckBox_Pomijaj_W_Optimie.Checked = Pomijaj_juz_istniejace_Optima
-            If Not IsNothing(x) Then
+            If Not IsNothing(JKDGV_Towary) Then
                 If JK_CheckBox_Pomijaj_W_Optimie.Checked Then
                     ' When skipping is on, the grid shows only rows with TowarID zero or negative.
                     ' Rows with a positive TowarID are hidden.
-                    x.DataSource_Where = " TowarID <= 0 "
+                    JKDGV_Towary.DataSource_Where = " TowarID <= 0 "
                 Else
-                    x.DataSource_Where = ""
+                    JKDGV_Towary.DataSource_Where = ""
                 End If
             End If
             '-----------------------------------
@@ -326,7 +317,7 @@ Partial Public Class Form31 : Inherits JK_Bibliotekax_4.Form_Pusta
         End If
         'Czyscimy tabele towary
         ___Towary_Class = Nothing
-        If Not IsNothing(x) Then x.Odswiez_DGV(___Towary_Class.Towary, False)
+        If Not IsNothing(JKDGV_Towary) Then JKDGV_Towary.Odswiez_DGV(___Towary_Class.Towary, False)
         ' The format number is derived from the combo text, not from its index.
         _Wybrany_Format = Oddaj_Numer_Formatu(ComboBox_TypPliku.Text)
     End Sub

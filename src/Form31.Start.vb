@@ -47,7 +47,7 @@ Partial Public Class Form31
 
     End Sub
 
-    Private Sub Form2_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub Form31_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
 
         JK_Bibliotekax_4.Module_JK_Licencja._Czy_Wersja_Demo = JK_Bibliotekax_4.Module_JK_Licencja._Czy_Wersja_Demo
         JK_Bibliotekax_4.Module_JK_Licencja._Licencja_WersjaNr = JK_Bibliotekax_4.Module_JK_Licencja._Licencja_WersjaNr
@@ -66,12 +66,12 @@ Partial Public Class Form31
 
         ' Product types are built in SQL so the combo gets kod 0 to 3 as values with matching
         ' labels.
-        Dim x As DataTable = JK_Bibliotekax_4.Module_JK_Tabele.Tabela_WykonajPolecenie_ExecuteReader("select kod = 0, tekst ='Towar prosty' union all " & _
+        Dim wTypy As DataTable = JK_Bibliotekax_4.Module_JK_Tabele.Tabela_WykonajPolecenie_ExecuteReader("select kod = 0, tekst ='Towar prosty' union all " & _
                                                                                                          "select kod = 1, tekst ='Towar złożony' union all " & _
                                                                                                          "select kod = 2, tekst ='Usługa prosta' union all " & _
                                                                                                          "select kod = 3, tekst ='Usługa złożona'")
 
-        ComboBox_Towar_Uslug.DataSource = x
+        ComboBox_Towar_Uslug.DataSource = wTypy
         ComboBox_Towar_Uslug.DisplayMember = "tekst"
         ComboBox_Towar_Uslug.ValueMember = "kod"
         ' Cleared so no product type appears pre-chosen after binding.
@@ -108,11 +108,10 @@ Partial Public Class Form31
 
     Public Sub Konfiguracja_Call()
 
-        Dim x As New Form4
-        x._Baza = TSCB_Wielofirmowosc.SelectedItem.value
-        Dim y As Form4 = x
-        y.ShowDialog(Me)
-        y.Dispose()
+        Dim wForm4 As New Form4
+        wForm4._Baza = TSCB_Wielofirmowosc.SelectedItem.value
+        wForm4.ShowDialog(Me)
+        wForm4.Dispose()
 
         ' Re-read after the dialog closes so format changes made there show at once.
         Odczytaj_Dostepne_Formaty_Plikow(TSCB_Wielofirmowosc.SelectedItem.value)
@@ -122,25 +121,24 @@ Partial Public Class Form31
     Private Sub Odczytaj_Dostepne_Formaty_Plikow(ByVal _Baza As String)
 
         ' Form4 is created only to call Wczytaj_Dane for this database; it is never shown here.
-        Dim x As New Form4
-        x._Baza = _Baza
-        Dim y As Form4 = x
-        y.Wczytaj_Dane(_Baza)
+        Dim wForm4 As New Form4
+        wForm4._Baza = _Baza
+        wForm4.Wczytaj_Dane(_Baza)
 
-        Dim x1() As String
+        Dim wFlagi() As String
 
         ' The setting is a "^"-separated list of "1"/"0" flags, position 0 for PROCERA_XML and 1
         ' for Silva_XLS; "1^0" enables only PROCERA_XML.
-        x1 = JK_Bibliotekax_4.JK_CFG.JK_CFG_Parametr_Odczytaj_Wartosci(_Baza, JK_Bibliotekax_4.JK_Struktury.MyApp_CFG_Parametry_Class.MyApp_CFG_Parametry_Enum_Typ.Parametr_Program, "Ustawienia formatów", , , , , , "")(0)(1).ToString.Split("^")
+        wFlagi = JK_Bibliotekax_4.JK_CFG.JK_CFG_Parametr_Odczytaj_Wartosci(_Baza, JK_Bibliotekax_4.JK_Struktury.MyApp_CFG_Parametry_Class.MyApp_CFG_Parametry_Enum_Typ.Parametr_Program, "Ustawienia formatów", , , , , , "")(0)(1).ToString.Split("^")
 
         ' Resizing to 101 slots lets flags up to index 100 be read even when the stored string has
         ' fewer parts; extra parts beyond 101 are dropped.
-        ReDim Preserve x1(100)
+        ReDim Preserve wFlagi(100)
 
         ' New slots from ReDim are Nothing; turning them into "0" makes a missing flag read as a
         ' disabled format.
-        For i = 0 To x1.Length - 1
-            If IsNothing(x1(i)) Then x1(i) = "0"
+        For i = 0 To wFlagi.Length - 1
+            If IsNothing(wFlagi(i)) Then wFlagi(i) = "0"
         Next
 
         ' Clearing first keeps repeated calls after the configuration dialog from adding duplicate
@@ -152,8 +150,8 @@ Partial Public Class Form31
             ' A format's combo index is its position among the enabled formats, not its flag
             ' position: with "0^1" Silva_XLS gets index 0. The saved "Wybrany typ pliku" index
             ' refers to this list.
-            If x1(0) = "1" Then ComboBox_TypPliku.Items.Add("PROCERA_XML")
-            If x1(1) = "1" Then ComboBox_TypPliku.Items.Add("Silva_XLS")
+            If wFlagi(0) = "1" Then ComboBox_TypPliku.Items.Add("PROCERA_XML")
+            If wFlagi(1) = "1" Then ComboBox_TypPliku.Items.Add("Silva_XLS")
 
             JK_Bibliotekax_4.Module_JK_Funkcje.oo()
         Catch ex As Exception
@@ -166,7 +164,7 @@ Partial Public Class Form31
     Private Sub Ustaw_Grid()
 
         Dim k As New JK_Bibliotekax_4.JKDGV_Class.Kolumny_Class
-        x = New JK_Bibliotekax_4.JKDGV_Class(DGV_Towary, k, CheckBox_EditOnGrid, Button_Towary_Filtruj, Button_Towary_FiltrujKasuj, TextBox2, New CheckBox With {.Name = "CheckBox_AutoSzukanie", .Checked = True}, Button_Odswiez, True, , , , , , JK_Bibliotekax_4.JKDGV_Class.DataSource_Type_Enum.Tablica_Statyczna, , , , , , , , ___Towary_Class.Towary)
+        JKDGV_Towary = New JK_Bibliotekax_4.JKDGV_Class(DGV_Towary, k, CheckBox_EditOnGrid, Button_Towary_Filtruj, Button_Towary_FiltrujKasuj, TextBox2, New CheckBox With {.Name = "CheckBox_AutoSzukanie", .Checked = True}, Button_Odswiez, True, , , , , , JK_Bibliotekax_4.JKDGV_Class.DataSource_Type_Enum.Tablica_Statyczna, , , , , , , , ___Towary_Class.Towary)
 
         k.Zmien_Parametry_Kolumny(DGV_Towary, "Nazwa", False, , , , , , , , False)
         k.Zmien_Parametry_Kolumny(DGV_Towary, "Opis", False, , , , , , , , False)
@@ -182,15 +180,15 @@ Partial Public Class Form31
         k.Zmien_Parametry_Kolumny(DGV_Towary, "KodDostawcy")
         k.Zmien_Parametry_Kolumny(DGV_Towary, "Grupa Towarowa", True)
 
-        x.Ukryj_Menu_Tylko_Odczyt_Danych()
+        JKDGV_Towary.Ukryj_Menu_Tylko_Odczyt_Danych()
 
-        x.Dodaj_Control_Do_EnabledAfterCheck(Button_Zapisz)
-        x.Dodaj_Control_Do_EnabledAfterCheck(Button_WykonajDzialania)
+        JKDGV_Towary.Dodaj_Control_Do_EnabledAfterCheck(Button_Zapisz)
+        JKDGV_Towary.Dodaj_Control_Do_EnabledAfterCheck(Button_WykonajDzialania)
 
 
-        x.Odswiez_DGV(___Towary_Class.Towary)
+        JKDGV_Towary.Odswiez_DGV(___Towary_Class.Towary)
 
-        x.WierszSumowania_Ukryj()
+        JKDGV_Towary.WierszSumowania_Ukryj()
 
 
     End Sub
@@ -198,7 +196,7 @@ Partial Public Class Form31
     Private Sub Wypelnij_TreeView_Grupy()
 
 
-        Dim p As DataTable = JK_Bibliotekax_4.Module_JK_Tabele.Tabela_Select("TwG_GIDNumer, TwG_GrONumer, '[' + TwG_Kod +'] ' + TwG_Nazwa as nazwa", _
+        Dim wGrupy As DataTable = JK_Bibliotekax_4.Module_JK_Tabele.Tabela_Select("TwG_GIDNumer, TwG_GrONumer, '[' + TwG_Kod +'] ' + TwG_Nazwa as nazwa", _
                                                                              "CDN.TwrGrupy", _
                                                                              "(TwG_GIDTyp = - 16) AND (TwG_GrOTyp = - 16) and (TwG_GIDNumer>0)", _
                                                                              "'[' + TwG_Kod +'] ' + TwG_Nazwa", _
@@ -212,7 +210,7 @@ Partial Public Class Form31
         ' whatever the name order.
         Dim wWezly As New Dictionary(Of String, TreeNode) From {{"0", TreeView_Grupy.Nodes("0")}}
 
-        For Each r As DataRow In p.Rows
+        For Each r As DataRow In wGrupy.Rows
             Dim t As New TreeNode
             t.Name = r.Item("TwG_GIDNumer")
             t.Text = r.Item("nazwa")
@@ -221,9 +219,9 @@ Partial Public Class Form31
 
         ' Each row attaches under its parent's node; the name ordering of the query keeps the
         ' order among the subgroups of one group.
-        For Each r As DataRow In p.Rows
-            Dim t2 As TreeNode = Nothing
-            If wWezly.TryGetValue(r.Item("TwG_GrONumer").ToString, t2) Then t2.Nodes.Add(wWezly(r.Item("TwG_GIDNumer").ToString))
+        For Each r As DataRow In wGrupy.Rows
+            Dim wRodzic As TreeNode = Nothing
+            If wWezly.TryGetValue(r.Item("TwG_GrONumer").ToString, wRodzic) Then wRodzic.Nodes.Add(wWezly(r.Item("TwG_GIDNumer").ToString))
         Next
 
     End Sub
@@ -232,46 +230,44 @@ Partial Public Class Form31
 
     Private Sub Odczytaj_Ustawienia_Zdjec()
 
-        Dim x As New JK_Bibliotekax_4.JK_Form_KomprsjaZdjec
-
-        Dim y = JK_Bibliotekax_4.JK_CFG.JK_CFG_Parametr_Odczytaj_Wartosci(TSCB_Wielofirmowosc.SelectedItem.value, JK_Bibliotekax_4.JK_Struktury.MyApp_CFG_Parametry_Class.MyApp_CFG_Parametry_Enum_Typ.Parametr_Program, "JK_Form_KomprsjaZdjec_", 1)
+        Dim wUstawienie = JK_Bibliotekax_4.JK_CFG.JK_CFG_Parametr_Odczytaj_Wartosci(TSCB_Wielofirmowosc.SelectedItem.value, JK_Bibliotekax_4.JK_Struktury.MyApp_CFG_Parametry_Class.MyApp_CFG_Parametry_Enum_Typ.Parametr_Program, "JK_Form_KomprsjaZdjec_", 1)
 
         ' Only the first returned entry decides whether compression is on; when it is off the
         ' other settings keep their defaults of 0, False or Nothing.
-        KompresujZdjecia = IIf(y(0)(1) = "1", True, False)
+        KompresujZdjecia = IIf(wUstawienie(0)(1) = "1", True, False)
 
         If KompresujZdjecia Then
 
 
-            Dim y1 = JK_Bibliotekax_4.JK_CFG.JK_CFG_Parametr_Odczytaj_Wartosci(TSCB_Wielofirmowosc.SelectedItem.value, JK_Bibliotekax_4.JK_Struktury.MyApp_CFG_Parametry_Class.MyApp_CFG_Parametry_Enum_Typ.Parametr_Program, "JK_Form_KomprsjaZdjec_", 1)
+            Dim wUstawienia = JK_Bibliotekax_4.JK_CFG.JK_CFG_Parametr_Odczytaj_Wartosci(TSCB_Wielofirmowosc.SelectedItem.value, JK_Bibliotekax_4.JK_Struktury.MyApp_CFG_Parametry_Class.MyApp_CFG_Parametry_Enum_Typ.Parametr_Program, "JK_Form_KomprsjaZdjec_", 1)
 
 
-            For Each y2 As String() In y1
-                Select Case y2(0)
+            For Each wPara As String() In wUstawienia
+                Select Case wPara(0)
                     Case "JK_Form_KomprsjaZdjec_"
-                        KompresujZdjecia = IIf(y2(1) = "1", True, False)
+                        KompresujZdjecia = IIf(wPara(1) = "1", True, False)
                     Case "JK_Form_KomprsjaZdjec_Wymiary"
-                        RadioButton_Wymiary = IIf(y2(1) = "1", True, False)
+                        Kompresja_Wymiary = IIf(wPara(1) = "1", True, False)
                     Case "JK_Form_KomprsjaZdjec_Waga"
-                        RadioButton_Waga = IIf(y2(1) = "1", True, False)
+                        Kompresja_Waga = IIf(wPara(1) = "1", True, False)
                     Case "JK_Form_KomprsjaZdjec_ObaWymiary"
-                        RadioButton_ObaWymiary = IIf(y2(1) = "1", True, False)
+                        Kompresja_ObaWymiary = IIf(wPara(1) = "1", True, False)
                     Case "JK_Form_KomprsjaZdjec_JedenWymiar"
-                        RadioButton_JedenWymiar = IIf(y2(1) = "1", True, False)
+                        Kompresja_JedenWymiar = IIf(wPara(1) = "1", True, False)
                     Case "JK_Form_KomprsjaZdjec_Szerokosc"
                         ' The string value converts implicitly to Integer; a non-numeric value
                         ' throws InvalidCastException.
-                        NumericUpDown_Szerokosc = y2(1)
+                        Kompresja_Szerokosc = wPara(1)
                     Case "JK_Form_KomprsjaZdjec_Wysokosc"
-                        NumericUpDown_Wysokosc = y2(1)
+                        Kompresja_Wysokosc = wPara(1)
                     Case "JK_Form_KomprsjaZdjec_ObaWymiaryDocelowe"
-                        RadioButton_ObaWymiaryDocelowe = IIf(y2(1) = "1", True, False)
+                        Kompresja_ObaWymiaryDocelowe = IIf(wPara(1) = "1", True, False)
                     Case "JK_Form_KomprsjaZdjec_WielkoscwBajtach"
-                        NumericUpDown_WielkoscwBajtach = y2(1)
+                        Kompresja_WielkoscwBajtach = wPara(1)
                     Case "JK_Form_KomprsjaZdjec_Postep_Kompresji"
-                        NumericUpDown_Postep_Kompresji = y2(1)
+                        Kompresja_Postep = wPara(1)
                     Case "JK_Form_KomprsjaZdjec_Przedrostek_Nazy_Pliku"
-                        TextBox_Przedrostek_Nazy_Pliku = y2(1)
+                        Przedrostek_Nazwy_Pliku = wPara(1)
                 End Select
 
             Next
@@ -281,9 +277,9 @@ Partial Public Class Form31
 
 
         _sciezka_do_foto = JK_Bibliotekax_4.Module_JK_Funkcje.JK_LastChar(JK_Bibliotekax_4.JK_Rejestry.Rejestr_Odczytaj("Folder tymczasowy pobranych zdjęć z linków").ToString.Trim, "\")
-        czy_jako_Atr = JK_Bibliotekax_4.JK_Rejestry.Rejestr_Odczytaj("Zapisuj dane binarne jako").ToString.Trim
+        Zapisuj_Dane_Binarne_Jako = JK_Bibliotekax_4.JK_Rejestry.Rejestr_Odczytaj("Zapisuj dane binarne jako").ToString.Trim
         _czy_to_PDF = False
-        _Folder_tymczasowy_foto1 = JK_Bibliotekax_4.Module_JK_Funkcje.JK_LastChar(JK_Bibliotekax_4.JK_Rejestry.Rejestr_Odczytaj("Folder tymczasowy zdjęć").ToString.Trim, "\")
+        _Folder_tymczasowy_foto = JK_Bibliotekax_4.Module_JK_Funkcje.JK_LastChar(JK_Bibliotekax_4.JK_Rejestry.Rejestr_Odczytaj("Folder tymczasowy zdjęć").ToString.Trim, "\")
 
 
     End Sub

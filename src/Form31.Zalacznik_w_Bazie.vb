@@ -46,7 +46,7 @@ Partial Public Class Form31
                                 Asm = New System.IO.FileStream(_sciezka_do_foto & _nazwa_foto, System.IO.FileMode.Open) ' Bez kompresji
 
                             ElseIf KompresujZdjecia = True And _Licencja_WersjaNr >= 1 Then
-                                If RadioButton_Wymiary = True Then
+                                If Kompresja_Wymiary = True Then
                                     Dim _FotoWejsciowe1 As System.Drawing.Image = New System.Drawing.Bitmap(_sciezka_do_foto & _nazwa_foto)
                                     Dim _Rozszerzenie_U As String
                                     ' The extension keeps its dot and is uppercased, so "a.jpg"
@@ -57,18 +57,18 @@ Partial Public Class Form31
                                     ' both exceed the limits. With one dimension chosen, either is
                                     ' enough. Only JPG, PNG and BMP are compressed, whatever the
                                     ' size.
-                                    If ((_FotoWejsciowe1.Width > NumericUpDown_Szerokosc And _FotoWejsciowe1.Height > NumericUpDown_Wysokosc And CBool(RadioButton_ObaWymiary)) Or
-                                    (_FotoWejsciowe1.Width > NumericUpDown_Szerokosc Or _FotoWejsciowe1.Height > NumericUpDown_Wysokosc) And RadioButton_JedenWymiar = True) And
+                                    If ((_FotoWejsciowe1.Width > Kompresja_Szerokosc And _FotoWejsciowe1.Height > Kompresja_Wysokosc And Kompresja_ObaWymiary) Or
+                                    (_FotoWejsciowe1.Width > Kompresja_Szerokosc Or _FotoWejsciowe1.Height > Kompresja_Wysokosc) And Kompresja_JedenWymiar = True) And
                                        (_Rozszerzenie_U = ".JPG" Or _Rozszerzenie_U = ".PNG" Or _Rozszerzenie_U = ".BMP") Then
 
                                         ' Disposing the Bitmap releases its lock on the source
                                         ' file.
                                         _FotoWejsciowe1.Dispose()
-                                        JK_Kompresuj_Zdjecie_Do_Wymiarow(_sciezka_do_foto, _nazwa_foto, _Folder_tymczasowy_foto1, 0,
-                                                                         NumericUpDown_Szerokosc, NumericUpDown_Wysokosc, CBool(RadioButton_ObaWymiaryDocelowe), NumericUpDown_Postep_Kompresji)
+                                        JK_Kompresuj_Zdjecie_Do_Wymiarow(_sciezka_do_foto, _nazwa_foto, _Folder_tymczasowy_foto, 0,
+                                                                         Kompresja_Szerokosc, Kompresja_Wysokosc, Kompresja_ObaWymiaryDocelowe, Kompresja_Postep)
                                         ' The compressor's output is read from the temporary
                                         ' folder, with "_" placed before the original name.
-                                        Asm = New System.IO.FileStream(_Folder_tymczasowy_foto1 & "_" & _nazwa_foto, System.IO.FileMode.Open) ' Z kompresją teporalną
+                                        Asm = New System.IO.FileStream(_Folder_tymczasowy_foto & "_" & _nazwa_foto, System.IO.FileMode.Open) ' Z kompresją teporalną
                                         JK_Redukuj_Pamiec()
                                     Else
                                         Form_Status_Dodaj_Opis("#P     Pomijam plik zdjęcia " & _sciezka_do_foto & _nazwa_foto & " wielkość pliku:" & _FotoWejsciowe1.Width & " na " & _FotoWejsciowe1.Height)
@@ -77,7 +77,7 @@ Partial Public Class Form31
                                     End If
 
                                 End If
-                                If RadioButton_Waga = True Then
+                                If Kompresja_Waga = True Then
                                     Dim File_test As New System.IO.FileStream(_sciezka_do_foto & _nazwa_foto, System.IO.FileMode.Open)
                                     Dim _Wielkosc_Zdjecia As Integer
                                     _Wielkosc_Zdjecia = File_test.Length
@@ -89,11 +89,11 @@ Partial Public Class Form31
                                     ' The threshold is the target size plus the tolerance percent.
                                     ' For example, 200000 bytes with 10 gives 220000, so files of
                                     ' 220000 bytes or less are used uncompressed.
-                                    If _Wielkosc_Zdjecia > CInt(NumericUpDown_WielkoscwBajtach * (1 + NumericUpDown_Postep_Kompresji / 100)) And
+                                    If _Wielkosc_Zdjecia > CInt(Kompresja_WielkoscwBajtach * (1 + Kompresja_Postep / 100)) And
                                 (_Rozszerzenie_U = ".JPG" Or _Rozszerzenie_U = ".PNG" Or _Rozszerzenie_U = ".BMP") Then
-                                        JK_Kompresuj_Zdjecie(_sciezka_do_foto, _nazwa_foto, _Folder_tymczasowy_foto1, _Wielkosc_Zdjecia,
-                                                             NumericUpDown_WielkoscwBajtach, NumericUpDown_Postep_Kompresji)
-                                        Asm = New System.IO.FileStream(_Folder_tymczasowy_foto1 & "_" & _nazwa_foto, System.IO.FileMode.Open) ' Z kompresją teporalną
+                                        JK_Kompresuj_Zdjecie(_sciezka_do_foto, _nazwa_foto, _Folder_tymczasowy_foto, _Wielkosc_Zdjecia,
+                                                             Kompresja_WielkoscwBajtach, Kompresja_Postep)
+                                        Asm = New System.IO.FileStream(_Folder_tymczasowy_foto & "_" & _nazwa_foto, System.IO.FileMode.Open) ' Z kompresją teporalną
                                         JK_Redukuj_Pamiec()
                                     Else
                                         Form_Status_Dodaj_Opis("#P     Pomijam plik zdjęcia " & _sciezka_do_foto & _nazwa_foto & " wielkość pliku:" & _Wielkosc_Zdjecia)
@@ -116,8 +116,8 @@ Partial Public Class Form31
                         ' Asm names the file to store, the compressed copy or the original (no
                         ' stream: the original); it is closed so that the file is not held.
                         Asm?.Close()
-                        Dim CDNBase As Object = JK_OPT_Login.CreateSession
-                        Dim DanaBinarna1 As CDNTwrb1.DanaBinarna = CDNBase.CreateObject("CDN.DaneBinarne").Addnew
+                        Dim Session_Foto As Object = JK_OPT_Login.CreateSession
+                        Dim DanaBinarna1 As CDNTwrb1.DanaBinarna = Session_Foto.CreateObject("CDN.DaneBinarne").Addnew
 
                         'W pliku powinna być ścieżka do pliku z danymi binarnymi
                         DanaBinarna1.DodajPlik2(If(Asm?.Name, _sciezka_do_foto & _nazwa_foto), CDNTwrb1.KompresjaPlikuEnum.KompresjaPliku_Brak)
@@ -131,7 +131,7 @@ Partial Public Class Form31
                         ' flag.
                         _Rozmiar = DanaBinarna1.Rozmiar
 
-                        CDNBase.save()
+                        Session_Foto.save()
                         ' The binary data gets its ID only after save, and the link below needs it
                         ' as DABID, so the save must come first.
                         _ID_DB = DanaBinarna1.ID
@@ -144,12 +144,12 @@ Partial Public Class Form31
 
                         Dim Towar_Zalacznik As CDNTwrb1.DaneBinarneLinkClass = _Towar_CDNTwrb1_ITowar.Zalaczniki.AddNew()
 
-                        Towar_Zalacznik.FileMode = 2
+                        Towar_Zalacznik.FileMode = CDNTwrb1.TCdnPlikMode.cPlikMode_Binary
                         Towar_Zalacznik.TwrID = _Towar_CDNTwrb1_ITowar.ID
                         Towar_Zalacznik.NazwaPliku = _prefiks_nazwy_foto & _nazwa_foto
                         Towar_Zalacznik.LocalFileName = _prefiks_nazwy_foto & _nazwa_foto
                         Towar_Zalacznik.Sciezka = _sciezka_do_foto & _prefiks_nazwy_foto & _nazwa_foto
-                        Towar_Zalacznik.Typ = 4
+                        Towar_Zalacznik.Typ = CDNTwrb1.TTwrZalacznikTyp.cTwrZalacznikTypInfo
                         Towar_Zalacznik.WBazie = 1
                         Towar_Zalacznik.DABID = _ID_DB
                         ' The e-shop flag is set only when the stored size is 500000 bytes or
@@ -197,7 +197,7 @@ Partial Public Class Form31
 
 #End Region
 #Region "Pomijaj pliki istniejące w Optimie"
-    Private Sub JK_CheckBox_Pomijaj_W_Optimie_Load(e As EventArgs) Handles JK_CheckBox_Pomijaj_W_Optimie.Checked_Event
+    Private Sub JK_CheckBox_Pomijaj_W_Optimie_Checked_Event(e As EventArgs) Handles JK_CheckBox_Pomijaj_W_Optimie.Checked_Event
 
 
         ' While the form loads settings, changing the checkbox must not write the value back.
@@ -209,15 +209,15 @@ Partial Public Class Form31
             JK_CFG_Parametr_Zapisz_Wartosc("Pomijaj istniejące w Optimie_" & ComboBox_TypPliku.SelectedIndex, IIf(JK_CheckBox_Pomijaj_W_Optimie.Checked = True, "1", "0"), TSCB_Wielofirmowosc.SelectedItem.value)
 
             ' The grid may not exist yet, so only the setting is saved.
-            If IsNothing(x) = False Then
+            If IsNothing(JKDGV_Towary) = False Then
                 If JK_CheckBox_Pomijaj_W_Optimie.Checked = True Then
                     ' Only rows with no ERP item, where TowarID is 0 or less, stay visible.
-                    x.DataSource_Where = " TowarID <= 0 "
+                    JKDGV_Towary.DataSource_Where = " TowarID <= 0 "
                 Else
-                    x.DataSource_Where = ""
+                    JKDGV_Towary.DataSource_Where = ""
                 End If
 
-                x.Odswiez_DGV(___Towary_Class.Towary)
+                JKDGV_Towary.Odswiez_DGV(___Towary_Class.Towary)
             End If
 
         End If

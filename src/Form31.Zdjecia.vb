@@ -47,7 +47,7 @@ Partial Public Class Form31
                     ' lookup is read as "not present".
                     Dim ex_czy_dodano_link As Boolean = True
                     Dim ex_plik_dodany_y_n As Boolean = True ' True jeśli plik już został dodany
-                    Dim ex2 As Object
+                    Dim Zalaczniki_O_Nazwie As Object
                     Dim Stream1 As System.IO.FileStream = Nothing
 
 
@@ -56,7 +56,7 @@ Partial Public Class Form31
                     Try
                         'Jeżeli załącznik o tej nazwie nie istnieje, zwracany jest błąd.
 
-                        ex2 = _Towar_CDNTwrb1_ITowar.Zalaczniki _
+                        Zalaczniki_O_Nazwie = _Towar_CDNTwrb1_ITowar.Zalaczniki _
                                 ("DBL_NazwaPliku = '" & Replace(_prefiks_nazwy_foto & _nazwa_foto, "'", "''") & "'")
 
                     Catch ex As Exception
@@ -105,7 +105,7 @@ Partial Public Class Form31
 
                                     ' Wymiary and Waga are tested as separate Ifs, not as Else
                                     ' branches.
-                                    If RadioButton_Wymiary = True Then
+                                    If Kompresja_Wymiary = True Then
                                         'Sprawdzanie wielkości pliku.
 
                                         Dim _Bitmapa As Drawing.Image
@@ -117,8 +117,8 @@ Partial Public Class Form31
                                         ' not over, while JedenWymiar compresses it. Only .JPG,
                                         ' .PNG and .BMP qualify, judged by the text after the last
                                         ' dot in upper case.
-                                        If (((_Bitmapa.Width > NumericUpDown_Szerokosc And _Bitmapa.Height > NumericUpDown_Wysokosc) And RadioButton_ObaWymiary = True) _
-                                                    Or ((_Bitmapa.Width > NumericUpDown_Szerokosc Or _Bitmapa.Height > NumericUpDown_Wysokosc) And RadioButton_JedenWymiar = True)) _
+                                        If (((_Bitmapa.Width > Kompresja_Szerokosc And _Bitmapa.Height > Kompresja_Wysokosc) And Kompresja_ObaWymiary = True) _
+                                                    Or ((_Bitmapa.Width > Kompresja_Szerokosc Or _Bitmapa.Height > Kompresja_Wysokosc) And Kompresja_JedenWymiar = True)) _
                                                 And (_format_pliku_foto = ".JPG" Or _format_pliku_foto = ".PNG" Or _format_pliku_foto = ".BMP") = True Then
                                             'Pomniejszanie pliku zdjęcia o nowe wymiary jeżeli plik spełnia kryteria.
 
@@ -128,8 +128,8 @@ Partial Public Class Form31
                                             ' compressor reads the source. The next line expects
                                             ' the result in the temp folder under "_" plus the
                                             ' file name.
-                                            JK_Kompresuj_Zdjecie_Do_Wymiarow(_sciezka_do_foto, _nazwa_foto, _Folder_tymczasowy_foto1, 0, NumericUpDown_Szerokosc, NumericUpDown_Wysokosc, RadioButton_ObaWymiaryDocelowe, NumericUpDown_Postep_Kompresji)
-                                            Stream1 = New System.IO.FileStream(_Folder_tymczasowy_foto1 & "_" & _nazwa_foto, System.IO.FileMode.Open)
+                                            JK_Kompresuj_Zdjecie_Do_Wymiarow(_sciezka_do_foto, _nazwa_foto, _Folder_tymczasowy_foto, 0, Kompresja_Szerokosc, Kompresja_Wysokosc, Kompresja_ObaWymiaryDocelowe, Kompresja_Postep)
+                                            Stream1 = New System.IO.FileStream(_Folder_tymczasowy_foto & "_" & _nazwa_foto, System.IO.FileMode.Open)
                                             JK_Redukuj_Pamiec()
                                         Else
                                             Form_Status_Dodaj_Opis("#P     Pomijam plik zdjęcia " & _sciezka_do_foto & _nazwa_foto & " wielkość pliku:" & _Bitmapa.Width & " na " & _Bitmapa.Height, False, "", False, False)
@@ -139,13 +139,13 @@ Partial Public Class Form31
 
                                     End If
 
-                                    If RadioButton_Waga = True Then
+                                    If Kompresja_Waga = True Then
                                         'Sprawdzanie wielkości pliku.
-                                        Dim _WaynoPliku As Integer
+                                        Dim _WielkoscPliku As Integer
                                         Dim _Plik As New System.IO.FileStream(_sciezka_do_foto & _nazwa_foto, System.IO.FileMode.Open)
                                         ' CInt throws OverflowException for files larger than
                                         ' Integer.MaxValue bytes, and the outer catch logs it.
-                                        _WaynoPliku = CInt(_Plik.Length)
+                                        _WielkoscPliku = CInt(_Plik.Length)
                                         _Plik.Close()
                                         _Plik.Dispose()
                                         Dim _format_pliku_foto As String = Mid(_nazwa_foto, InStrRev(_nazwa_foto, ".")).ToUpper
@@ -153,13 +153,13 @@ Partial Public Class Form31
                                         ' Tolerance example: with 500000 bytes and 10, the limit
                                         ' is CInt(500000 * 1.1) = 550000, so files up to 550000
                                         ' bytes are left as they are.
-                                        If _WaynoPliku > CInt(NumericUpDown_WielkoscwBajtach * (1 + (NumericUpDown_Postep_Kompresji / 100))) _
+                                        If _WielkoscPliku > CInt(Kompresja_WielkoscwBajtach * (1 + (Kompresja_Postep / 100))) _
                                             And (_format_pliku_foto = ".JPG" Or _format_pliku_foto = ".PNG" Or _format_pliku_foto = ".BMP") = True Then
-                                            JK_Kompresuj_Zdjecie(_sciezka_do_foto, _nazwa_foto, _Folder_tymczasowy_foto1, _WaynoPliku, NumericUpDown_WielkoscwBajtach, NumericUpDown_Postep_Kompresji)
-                                            Stream1 = New System.IO.FileStream(_Folder_tymczasowy_foto1 & "_" & _nazwa_foto, System.IO.FileMode.Open)
+                                            JK_Kompresuj_Zdjecie(_sciezka_do_foto, _nazwa_foto, _Folder_tymczasowy_foto, _WielkoscPliku, Kompresja_WielkoscwBajtach, Kompresja_Postep)
+                                            Stream1 = New System.IO.FileStream(_Folder_tymczasowy_foto & "_" & _nazwa_foto, System.IO.FileMode.Open)
                                             JK_Redukuj_Pamiec()
                                         Else
-                                            Form_Status_Dodaj_Opis("#P     Pomijam plik zdjęcia " & _sciezka_do_foto & _nazwa_foto & " wielkość pliku:" & _WaynoPliku, False, "", False, False)
+                                            Form_Status_Dodaj_Opis("#P     Pomijam plik zdjęcia " & _sciezka_do_foto & _nazwa_foto & " wielkość pliku:" & _WielkoscPliku, False, "", False, False)
 
                                             Stream1 = New System.IO.FileStream(_sciezka_do_foto & _nazwa_foto, System.IO.FileMode.Open)
 
@@ -257,11 +257,11 @@ Partial Public Class Form31
 
                 '******************************
                 'Sprawdź czy plik nie został doadny jeżeli był dodany jako Obrazek, a  nie załącznik
-                Dim Hasla As DataTable
+                Dim Zdjecia_Atrybutu As DataTable
                 ' Matches on either DAB_NazwaPliku or DAB_Nazwa with quotes doubled. The attribute
                 ' and product ids are numbers concatenated into the filter.
-                Hasla = Tabela_Select("DAB_DABID", "CDN.DaneBinarne INNER JOIN CDN.TwrAtrybuty ON CDN.DaneBinarne.DAB_DABID = CDN.TwrAtrybuty.TwA_DABID", "TwA_DeAId = " & _ATR_Zdjecie.id & " and TwA_TwrId = " & _Towar_CDNTwrb1_ITowar.ID & " and (DAB_NazwaPliku = '" & Replace(_prefiks_nazwy_foto & _nazwa_foto, "'", "''") & "' or DAB_Nazwa = '" & Replace(_prefiks_nazwy_foto & _nazwa_foto, "'", "''") & "')", "", False, 0)
-                If Hasla.Rows.Count > 0 Then
+                Zdjecia_Atrybutu = Tabela_Select("DAB_DABID", "CDN.DaneBinarne INNER JOIN CDN.TwrAtrybuty ON CDN.DaneBinarne.DAB_DABID = CDN.TwrAtrybuty.TwA_DABID", "TwA_DeAId = " & _ATR_Zdjecie.id & " and TwA_TwrId = " & _Towar_CDNTwrb1_ITowar.ID & " and (DAB_NazwaPliku = '" & Replace(_prefiks_nazwy_foto & _nazwa_foto, "'", "''") & "' or DAB_Nazwa = '" & Replace(_prefiks_nazwy_foto & _nazwa_foto, "'", "''") & "')", "", False, 0)
+                If Zdjecia_Atrybutu.Rows.Count > 0 Then
 
                     Form_Status_Dodaj_Opis("#P     Pomijam plik zdjęcia " & _sciezka_do_foto & _prefiks_nazwy_foto & _nazwa_foto & " ; plik już dodany jako atrybut.", False, "", False, False)
                     ' Exit Try leaves the whole method body, so no attribute is created.
@@ -304,21 +304,21 @@ Partial Public Class Form31
 
                             ElseIf KompresujZdjecia = True And Module_JK_Licencja._Licencja_WersjaNr >= 1 Then
 
-                                If RadioButton_Wymiary = True Then
+                                If Kompresja_Wymiary = True Then
                                     'Sprawdzanie wielkości pliku.
 
                                     Dim _Bitmapa As Drawing.Image
                                     _Bitmapa = New Bitmap(_sciezka_do_foto & _nazwa_foto)
                                     Dim _format_pliku_foto As String = Mid(_nazwa_foto, InStrRev(_nazwa_foto, ".")).ToUpper
 
-                                    If (((_Bitmapa.Width > NumericUpDown_Szerokosc And _Bitmapa.Height > NumericUpDown_Wysokosc) And RadioButton_ObaWymiary = True) _
-                                                Or ((_Bitmapa.Width > NumericUpDown_Szerokosc Or _Bitmapa.Height > NumericUpDown_Wysokosc) And RadioButton_JedenWymiar = True)) _
+                                    If (((_Bitmapa.Width > Kompresja_Szerokosc And _Bitmapa.Height > Kompresja_Wysokosc) And Kompresja_ObaWymiary = True) _
+                                                Or ((_Bitmapa.Width > Kompresja_Szerokosc Or _Bitmapa.Height > Kompresja_Wysokosc) And Kompresja_JedenWymiar = True)) _
                                             And (_format_pliku_foto = ".JPG" Or _format_pliku_foto = ".PNG" Or _format_pliku_foto = ".BMP") = True Then
                                         'Pomniejszanie pliku zdjęcia o nowe wymiary jeżeli plik spełnia kryteria.
 
                                         _Bitmapa.Dispose()
-                                        JK_Kompresuj_Zdjecie_Do_Wymiarow(_sciezka_do_foto, _nazwa_foto, _Folder_tymczasowy_foto1, 0, NumericUpDown_Szerokosc, NumericUpDown_Wysokosc, RadioButton_ObaWymiaryDocelowe, NumericUpDown_Postep_Kompresji)
-                                        Stream1 = New System.IO.FileStream(_Folder_tymczasowy_foto1 & "_" & _nazwa_foto, System.IO.FileMode.Open)
+                                        JK_Kompresuj_Zdjecie_Do_Wymiarow(_sciezka_do_foto, _nazwa_foto, _Folder_tymczasowy_foto, 0, Kompresja_Szerokosc, Kompresja_Wysokosc, Kompresja_ObaWymiaryDocelowe, Kompresja_Postep)
+                                        Stream1 = New System.IO.FileStream(_Folder_tymczasowy_foto & "_" & _nazwa_foto, System.IO.FileMode.Open)
                                         JK_Redukuj_Pamiec()
                                     Else
                                         Form_Status_Dodaj_Opis("#P     Pomijam plik zdjęcia " & _sciezka_do_foto & _nazwa_foto & " wielkość pliku:" & _Bitmapa.Width & " na " & _Bitmapa.Height, False, "", False, False)
@@ -327,22 +327,22 @@ Partial Public Class Form31
                                     End If
                                 End If
 
-                                If RadioButton_Waga = True Then
+                                If Kompresja_Waga = True Then
                                     'Sprawdzanie wielkości pliku.
-                                    Dim _WaynoPliku As Integer
+                                    Dim _WielkoscPliku As Integer
                                     Dim _Plik As New System.IO.FileStream(_sciezka_do_foto & _nazwa_foto, System.IO.FileMode.Open)
-                                    _WaynoPliku = CInt(_Plik.Length)
+                                    _WielkoscPliku = CInt(_Plik.Length)
                                     _Plik.Close()
                                     _Plik.Dispose()
                                     Dim _format_pliku_foto As String = Mid(_nazwa_foto, InStrRev(_nazwa_foto, ".")).ToUpper
 
-                                    If _WaynoPliku > CInt(NumericUpDown_WielkoscwBajtach * (1 + (NumericUpDown_Postep_Kompresji / 100))) _
+                                    If _WielkoscPliku > CInt(Kompresja_WielkoscwBajtach * (1 + (Kompresja_Postep / 100))) _
                                         And (_format_pliku_foto = ".JPG" Or _format_pliku_foto = ".PNG" Or _format_pliku_foto = ".BMP") = True Then
-                                        JK_Kompresuj_Zdjecie(_sciezka_do_foto, _nazwa_foto, _Folder_tymczasowy_foto1, _WaynoPliku, NumericUpDown_WielkoscwBajtach, NumericUpDown_Postep_Kompresji)
-                                        Stream1 = New System.IO.FileStream(_Folder_tymczasowy_foto1 & "_" & _nazwa_foto, System.IO.FileMode.Open)
+                                        JK_Kompresuj_Zdjecie(_sciezka_do_foto, _nazwa_foto, _Folder_tymczasowy_foto, _WielkoscPliku, Kompresja_WielkoscwBajtach, Kompresja_Postep)
+                                        Stream1 = New System.IO.FileStream(_Folder_tymczasowy_foto & "_" & _nazwa_foto, System.IO.FileMode.Open)
                                         JK_Redukuj_Pamiec()
                                     Else
-                                        Form_Status_Dodaj_Opis("#P     Pomijam plik zdjęcia " & _sciezka_do_foto & _nazwa_foto & " wielkość pliku:" & _WaynoPliku, False, "", False, False)
+                                        Form_Status_Dodaj_Opis("#P     Pomijam plik zdjęcia " & _sciezka_do_foto & _nazwa_foto & " wielkość pliku:" & _WielkoscPliku, False, "", False, False)
 
                                         Stream1 = New System.IO.FileStream(_sciezka_do_foto & _nazwa_foto, System.IO.FileMode.Open)
 

@@ -38,11 +38,11 @@ Partial Public Class Form31
     Public Cena_Pierwotna As String
     Public Stawka_VAT As String
 
-    Public x As JK_Bibliotekax_4.JKDGV_Class
+    Public JKDGV_Towary As JK_Bibliotekax_4.JKDGV_Class
 
     Public _Czy_Wiele_Towarow As Boolean
 
-    Private TextBox_Przedrostek_Nazy_Pliku As String
+    Private Przedrostek_Nazwy_Pliku As String
 
     Private _ATR_Zdjecie As Object
     ''' <summary>
@@ -50,21 +50,20 @@ Partial Public Class Form31
     ''' </summary>
     Private Atrybut1 As CDNTwrb1.TwrAtrybut
     Private _sciezka_do_foto As String
-    Private czy_jako_Atr As String
+    Private Zapisuj_Dane_Binarne_Jako As String
     Private _czy_to_PDF As Boolean
-    Private _Folder_tymczasowy_foto1 As String
+    Private _Folder_tymczasowy_foto As String
     ''' <summary>
-    ''' Despite their control-style names, these fields hold plain numbers and flags, not controls,
-    ''' so no designer code creates or disposes them.
+    ''' The photo compression settings ("JK_Form_KomprsjaZdjec_*"), read by Odczytaj_Ustawienia_Zdjec.
     ''' </summary>
-    Private NumericUpDown_Postep_Kompresji As Integer
-    Private NumericUpDown_WielkoscwBajtach As Integer
-    Private NumericUpDown_Wysokosc As Integer
-    Private NumericUpDown_Szerokosc As Integer
-    Private RadioButton_ObaWymiaryDocelowe As Boolean
-    Private RadioButton_ObaWymiary As Boolean
-    Private RadioButton_Wymiary As Boolean
-    Private RadioButton_Waga As Boolean
-    Private RadioButton_JedenWymiar As Boolean
+    Private Kompresja_Postep As Integer
+    Private Kompresja_WielkoscwBajtach As Integer
+    Private Kompresja_Wysokosc As Integer
+    Private Kompresja_Szerokosc As Integer
+    Private Kompresja_ObaWymiaryDocelowe As Boolean
+    Private Kompresja_ObaWymiary As Boolean
+    Private Kompresja_Wymiary As Boolean
+    Private Kompresja_Waga As Boolean
+    Private Kompresja_JedenWymiar As Boolean
 
 End Class

@@ -188,12 +188,11 @@ Public Class Form4
 
             Application.DoEvents()
 
-            ' Code page 65001 is UTF-8. The whole file is read once and the same text is given to
-            ' every format test. A file that cannot be read is reported and nothing is tested.
-            Dim e_Enkoding As System.Text.Encoding = System.Text.Encoding.GetEncoding(65001)
+            ' The whole file is read once (UTF-8) and the same text is given to every format test.
+            ' A file that cannot be read is reported and nothing is tested.
             Dim Dokument As String
             Try
-                Using fs As System.IO.StreamReader = New System.IO.StreamReader(OFD.FileName, e_Enkoding)
+                Using fs As System.IO.StreamReader = New System.IO.StreamReader(OFD.FileName, System.Text.Encoding.UTF8)
                     Dokument = fs.ReadToEnd()
                 End Using
             Catch ex As Exception
@@ -255,16 +254,13 @@ Public Class Form4
             ' "&amp;" is replaced with a space before parsing.
             dok = dok.Replace("&amp;", " ")
             ___Towary_Class = Nothing
-            Dim czy_sukces As Boolean = False
             Select Case TypPliku
                 Case "PROCERA_XML"
-                    czy_sukces = PROCERA_XML(dok, True)
+                    czy_plik_ok = PROCERA_XML(dok, True)
                 Case Else
                     oo()
-                    czy_sukces = False
+                    czy_plik_ok = False
             End Select
-
-            czy_plik_ok = czy_sukces
         Catch ex As Exception
             oo()
             czy_plik_ok = False

@@ -19,14 +19,14 @@ Public Module JK_Module_Towary
 
         ' Entries are separated by ^, each pairing a column header with a product field as
         ' header~field, e.g. NAZWA (Ogólne-Nazwa)~Twr_Nazwa.
-        Dim sEncoding As String = "SGT (Ogólne-Kod)~Twr_Kod^S/T (Dodatkowe-Opis)~Twr_Opis^" & _
+        Dim sMapowanie As String = "SGT (Ogólne-Kod)~Twr_Kod^S/T (Dodatkowe-Opis)~Twr_Opis^" & _
                                 "SPINACZ ZAMIENNIKÓW (Atrybuty-Spinacz-Wartość)~Atr_Spinacz^" & _
                                 "NAZWA (Ogólne-Nazwa)~Twr_Nazwa^PN (Dodatkowe-Kod u dostawcy)~Twr_KodDostawcy^" & _
                                 "GRUPA (Ogólne-Grupa)~Twr_Grupa^JEDNOSTKA (Ogólne-Jedn. Podstawowa)~Twr_JM"
 
         ' Czy_Test is passed on unchanged and defaults to False, so callers must opt in to test
         ' mode.
-        Return Wczytaj___XLS("Wydania3", sEncoding, Czy_Test)
+        Return Wczytaj___XLS("Wydania3", sMapowanie, Czy_Test)
 
     End Function
 
@@ -34,9 +34,9 @@ Public Module JK_Module_Towary
     Public Function Silva_XLS(ByVal dok As String, Optional ByVal Czy_Test As Boolean = False) As Boolean
 
         ' The same header~field pairs as Fensavan_XLS, read from the first sheet.
-        Dim sEncoding As String = "INDEKS~Twr_Kod^NAZWA~Twr_Nazwa^EAN~Twr_EAN^JM~Twr_JM^CENA~Twr_Cena^VAT~Twr_Stawka"
+        Dim sMapowanie As String = "INDEKS~Twr_Kod^NAZWA~Twr_Nazwa^EAN~Twr_EAN^JM~Twr_JM^CENA~Twr_Cena^VAT~Twr_Stawka"
 
-        Return Wczytaj___XLS("", sEncoding, Czy_Test)
+        Return Wczytaj___XLS("", sMapowanie, Czy_Test)
 
     End Function
 
@@ -87,12 +87,12 @@ Public Module JK_Module_Towary
     End Function
 
     ' Reads pOpenFileDialog.FileName (.xlsx or .xls). The first row of the sheet holds the
-    ' headers, matched to the header~field pairs of sEncoding; an empty sheet name means the
+    ' headers, matched to the header~field pairs of sMapowanie; an empty sheet name means the
     ' first sheet.
-    Public Function Wczytaj___XLS(ByVal arkusz As String, ByVal sEncoding As String, Optional ByVal Czy_Test As Boolean = False) As Boolean
+    Public Function Wczytaj___XLS(ByVal arkusz As String, ByVal sMapowanie As String, Optional ByVal Czy_Test As Boolean = False) As Boolean
 
         Dim wPola As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
-        For Each wPara As String In sEncoding.Split("^"c)
+        For Each wPara As String In sMapowanie.Split("^"c)
             Dim wCzesci() As String = wPara.Split("~"c)
             If wCzesci.Length = 2 Then wPola(wCzesci(0).Trim) = wCzesci(1).Trim
         Next
