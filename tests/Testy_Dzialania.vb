@@ -36,7 +36,7 @@ Public Class Testy_Dzialania
                        Assert.Equal(JK_Bibliotekax_4.JK_Struktury.StawkaVAT_Flaga_Enum.Stawka, t.StawkaVAT_FLAGA)
                        Assert.Equal({"szt", "GTU_06", "NARZ"}, {t.JM, t.GTU, t.GrupaTowarowa_Kod})
                        Assert.Equal({knt, 5}, {t.DostawcaID, t.GrupaTowarowa})
-                       Assert.Equal({1, 1}, {CInt(t.FormatCalkowity), CInt(t.SplitPay)})
+                       Assert.Equal({JK_Bibliotekax_4.JK_Struktury._Tak_Nie.Tak, JK_Bibliotekax_4.JK_Struktury._Tak_Nie.Tak}, {t.FormatCalkowity, t.SplitPay})
                    Next
                    Dim a3 = Towar("A3")
                    Assert.Null(a3.KodDostawcy)

@@ -9,7 +9,7 @@ Public Class Testy_Pliki
                Dim id2 = Towar_ERP("ERP-2", "Po EAN", "op")
                SQL("INSERT INTO CDN.TwrEan (TwE_TwrId, TwE_EAN, TwE_JM) VALUES (" & id2 & ", '5900000000017', 'op'); SELECT 1")
                Dim id3 = Towar_ERP("ERP-3", "Po numerze", "m", "", "NK-3")
-               Dim id4 = Towar_ERP("ERP-4", "Nie ten", "szt")
+               Towar_ERP("ERP-4", "Nie ten", "szt")
                Dim xml = "<Towary>" &
                    Towar_XML("KOD-1", "Pierwszy", "<StawkaVAT>23</StawkaVAT><Cena>12.50</Cena>") &
                    Towar_XML("", "Drugi", "<EAN>5900000000017</EAN><StawkaVAT>zw</StawkaVAT>") &
@@ -112,20 +112,20 @@ Public Class Testy_Pliki
                Wyczysc_Stan()
                Z_Form31(Sub(f)
                    ' Form4 as the status-bar icon opens it: untick all, tick Silva_XLS, save.
-                   Okno = Sub(okno)
-                              Dim dgv = Kontrolka(Of DataGridView)(okno, "DGV")
-                              Kontrolka(Of Button)(okno, "Button_UnCheckAll").PerformClick()
+                   Okno = Sub(form4)
+                              Dim dgv = Kontrolka(Of DataGridView)(form4, "DGV")
+                              Kontrolka(Of Button)(form4, "Button_UnCheckAll").PerformClick()
                               ' A click on Silva_XLS's check box, then on Zapisz: each control's own mouse down and up.
                               Dim r = dgv.GetCellDisplayRectangle(0, 1, False)
                               Klik(dgv, New Drawing.Point(r.X + r.Width \ 2, r.Y + r.Height \ 2))
-                              Klik(Kontrolka(Of Button)(okno, "Button_Zapisz"), New Drawing.Point(5, 5))
+                              Klik(Kontrolka(Of Button)(form4, "Button_Zapisz"), New Drawing.Point(5, 5))
                           End Sub
                    f.SS_Dolny.Items.Cast(Of ToolStripItem).Last.PerformClick()
                    Assert.Equal({"Silva_XLS"}, Kontrolka(Of ComboBox)(f, "ComboBox_TypPliku").Items.Cast(Of Object).Select(Function(o) o.ToString).ToArray)
                         End Sub)
 
-               Dim xml = Plik("dobry.xml", "<Towary>" & Towar_XML("T1", "Test") & "</Towary>")
-               For Each plikTestu In {xml, Plik("zly.xml", "<Inne/>")}
+               Dim dobryPlik = Plik("dobry.xml", "<Towary>" & Towar_XML("T1", "Test") & "</Towary>")
+               For Each plikTestu In {dobryPlik, Plik("zly.xml", "<Inne/>")}
                    Dim f4 As New JK_Import_Towarow.Form4 With {._Baza = Firma, .Czy_Testowanie = True}
                    f4.Show()
                    Try
@@ -134,7 +134,7 @@ Public Class Testy_Pliki
                        Kontrolka(Of Button)(f4, "Button_Testuj_Plik").PerformClick()
                        Czekaj(200)
                        Dim dgv = Kontrolka(Of DataGridView)(f4, "DGV")
-                       Assert.Equal(If(plikTestu = xml, "OK", "Błąd struktury!"), dgv.Rows(0).Cells("DGV_Formaty_Test").Value)
+                       Assert.Equal(If(plikTestu = dobryPlik, "OK", "Błąd struktury!"), dgv.Rows(0).Cells("DGV_Formaty_Test").Value)
                    Finally
                        f4.Close()
                    End Try

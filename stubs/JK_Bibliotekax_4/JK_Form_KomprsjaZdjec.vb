@@ -52,7 +52,7 @@ Namespace JK_Bibliotekax_4
         Private Function Baza() As String
             Dim f As Form_Pusta = TryCast(Owner, Form_Pusta)
             If f Is Nothing OrElse f.TSCB_Wielofirmowosc.SelectedItem Is Nothing Then Return ""
-            Return CStr(CObj(f.TSCB_Wielofirmowosc.SelectedItem).value)
+            Return CStr(f.TSCB_Wielofirmowosc.SelectedItem.value)
         End Function
 
         Private Function Czytaj(nazwa As String, domyslna As String) As String
@@ -150,8 +150,7 @@ Namespace JK_Bibliotekax_4
         ''' <summary>Loads a picture without keeping its file locked.</summary>
         Private Function Wczytaj_Obraz(plik As String) As Image
             Using ms As New MemoryStream(File.ReadAllBytes(plik)), obraz As Image = Image.FromStream(ms)
-                Dim kopia As New Bitmap(obraz)
-                Return kopia
+                Return New Bitmap(obraz)
             End Using
         End Function
 
